@@ -882,7 +882,7 @@ Partial Public NotInheritable Class BExVarScreen
     End Sub
 
     Private Sub SaveVariant()
-        Dim lDlgSaveAs As BExSaveAsVariant
+        Dim lDlgSaveAs As BExSaveVariant
 
         Dim lcheckVariables As Boolean
         Try
@@ -896,15 +896,16 @@ Partial Public NotInheritable Class BExVarScreen
                 End If
             Else
                 ' With a variant selected, the stored variant is deleted on the server under
-                ' its key and the list is reloaded, re-selecting by description. Without one,
-                ' the Save As dialog is shown.
+                ' its key, the values are saved again under its description and the list is
+                ' reloaded, re-selecting by description. Without one, the Save As dialog is shown.
                 If Not cmbVariantList.SelectedItem Is Nothing Then
                     pVariables.DeleteVariant(CType(cmbVariantList.SelectedItem, ComboBoxEntry).Key)
                     SelectedVariant = CType(cmbVariantList.SelectedItem, ComboBoxEntry).ToString
+                    pVariables = pVariables.SaveVariant(SelectedVariant)
 
                     LoadVariants()
                 Else
-                    lDlgSaveAs = New BExSaveAsVariant(pVariables, Me)
+                    lDlgSaveAs = New BExSaveVariant(pVariables, Me)
                     If lDlgSaveAs.ShowDialog() = DialogResult.OK Then
                         pSelChanged = False
                         LoadVariants()
@@ -1451,7 +1452,7 @@ Partial Public NotInheritable Class BExVarScreen
             Dim lVariable As String = lCboBox.Key
 
             ' The dialog receives both the description and the key of the selected variant.
-            Dim lDlgSaveAs As New BExSaveAsVariant(pVariables, Me, lVariableText, lVariable)
+            Dim lDlgSaveAs As New BExSaveVariant(pVariables, Me, lVariableText, lVariable)
             If lDlgSaveAs.ShowDialog() = DialogResult.OK Then
                 LoadVariants()
             End If
@@ -1466,7 +1467,7 @@ Partial Public NotInheritable Class BExVarScreen
 
     Private Sub SaveAsVariant()
 
-        Dim lDlgSaveAs As BExSaveAsVariant
+        Dim lDlgSaveAs As BExSaveVariant
 
         Try
             Call ButtonsEnabled(False)
@@ -1483,7 +1484,7 @@ Partial Public NotInheritable Class BExVarScreen
                     LoadVariants()
                 Else
 
-                    lDlgSaveAs = New BExSaveAsVariant(pVariables, Me)
+                    lDlgSaveAs = New BExSaveVariant(pVariables, Me)
                     If lDlgSaveAs.ShowDialog() = DialogResult.OK Then
                         pSelChanged = False
                         LoadVariants()

@@ -1,0 +1,122 @@
+Imports System.Reflection
+Imports com.sap.bi.et.analyzer.api.variables
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Drives the dialogs as a user would: answers a modal form when it shows, finds a variable's row
+''' and raises the events a mouse or keyboard would.
+''' </summary>
+Friend Module Helpers
+
+    ''' <summary>
+    ''' Runs iAction once on the first shown form of type T, from a timer of the UI thread, so a
+    ''' modal dialog can be answered.
+    ''' </summary>
+    Friend Sub Answer(Of T As Form)(ByVal iAction As Action(Of T))
+        Dim lTimer As New Timer
+        lTimer.Interval = 50
+        AddHandler lTimer.Tick, Sub()
+                                    For Each lForm As Form In Application.OpenForms
+                                        If TypeOf lForm Is T AndAlso lForm.Visible Then
+                                            lTimer.Stop()
+                                            lTimer.Dispose()
+                                            iAction(CType(lForm, T))
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        lTimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Answers Mono's message box by pressing the button with that caption.
+    ''' </summary>
+    Friend Sub AnswerMessageBox(ByVal iCaption As String, ByVal eText As Text.StringBuilder)
+        Answer(Of Form)(Sub(iForm)
+                            If iForm.GetType().Name <> "MessageBoxForm" Then
+                                AnswerMessageBox(iCaption, eText)
+                                Return
+                            End If
+                            eText.Append(iForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(iForm))
+                            For Each lControl As Control In iForm.Controls
+                                If TypeOf lControl Is Button AndAlso lControl.Text.Replace("&", "") = iCaption Then CType(lControl, Button).PerformClick()
+                            Next
+                        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The control of type T whose Tag is the variable with that name.
+    ''' </summary>
+    Friend Function Row(Of T As Control)(ByVal iParent As Control, ByVal iName As String) As T
+        For Each lControl As Control In iParent.Controls
+            If TypeOf lControl Is T AndAlso TypeOf lControl.Tag Is BExVariable AndAlso CType(lControl.Tag, BExVariable).Name = iName Then Return CType(lControl, T)
+        Next
+        Return Nothing
+    End Function
+
+    Friend Function Variable(ByVal iVariables As BExVariables, ByVal iName As String) As BExVariable
+        For Each lVariable As BExVariable In iVariables
+            If lVariable.Name = iName Then Return lVariable
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The values of a variable as "sign op low high" lines.
+    ''' </summary>
+    Friend Function Values(ByVal iVariables As BExVariables, ByVal iName As String) As String
+        Dim lLines As New ArrayList
+        For Each lValue As BExValue In Variable(iVariables, iName).VariableValues
+            lLines.Add(Trim(lValue.GetValue.Sign & " " & lValue.GetValue.Operator & " " & lValue.GetValue.LowInt & " " & lValue.GetValue.HighInt))
+        Next
+        Return String.Join("|", CType(lLines.ToArray(GetType(String)), String()))
+    End Function
+
+    ''' <summary>
+    ''' Calls a protected On... method, as the control does on a click, key or focus change.
+    ''' </summary>
+    Friend Sub Raise(ByVal iTarget As Object, ByVal iMethod As String, Optional ByVal iEventArgs As EventArgs = Nothing)
+        Dim lMethod As MethodInfo = Nothing
+        Dim lType As Type = iTarget.GetType()
+        Do While lMethod Is Nothing
+            lMethod = lType.GetMethod(iMethod, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
+            lType = lType.BaseType
+        Loop
+        lMethod.Invoke(iTarget, New Object() {If(iEventArgs, EventArgs.Empty)})
+    End Sub
+
+    ''' <summary>
+    ''' Opens a dropdown's list and returns what it lists.
+    ''' </summary>
+    Friend Function OpenList(ByVal iDropDown As Control) As ComboBox
+        Dim lComboBox As ComboBox = CType(iDropDown.Controls(0), ComboBox)
+        Raise(lComboBox, "OnDropDown")
+        Return lComboBox
+    End Function
+
+    ''' <summary>
+    ''' Opens a dropdown's list and picks the entry that starts with that text.
+    ''' </summary>
+    Friend Sub Pick(ByVal iDropDown As Control, ByVal iText As String)
+        Dim lComboBox As ComboBox = OpenList(iDropDown)
+        For lIdx As Integer = 0 To lComboBox.Items.Count - 1
+            If lComboBox.Items(lIdx).ToString().StartsWith(iText) Then lComboBox.SelectedIndex = lIdx
+        Next
+        Raise(lComboBox, "OnSelectionChangeCommitted")
+    End Sub
+
+    ''' <summary>
+    ''' Types entries into a dropdown and leaves it.
+    ''' </summary>
+    Friend Sub Type(ByVal iDropDown As Control, ByVal iText As String)
+        Dim lComboBox As ComboBox = CType(iDropDown.Controls(0), ComboBox)
+        lComboBox.Text = iText
+        Raise(lComboBox, "OnValidated")
+    End Sub
+
+    Friend Function Shown(ByVal iDropDown As Control) As String
+        Return iDropDown.Controls(0).Text
+    End Function
+
+End Module

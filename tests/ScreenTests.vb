@@ -1,0 +1,68 @@
+Imports com.sap.bi.et.analyzer.api.variables
+Imports com.sap.bi.et.analyzer.variablescreen
+Imports com.sap.bi.et.selector.BExSelectorDialog
+
+''' <summary>
+''' The variable screen's own jobs: open, OK, Cancel.
+''' </summary>
+Public Class ScreenTests
+
+    <Fact>
+    Public Sub OpenShowsOneRowPerShownVariableInCaptionedBoxes()
+        Dim lScreen As New BExVarScreen(example.Program.CreateContainer())
+        Dim lCaptions As New List(Of String)
+        Dim lLabels As New List(Of String)
+        Dim lDropDowns, lTextBoxes As Integer
+        Answer(Of BExVarScreen)(Sub(iScreen)
+                                    For Each lControl As Control In iScreen.pnlAreaMiddle.Controls
+                                        If TypeOf lControl Is GroupBox AndAlso lControl.Visible Then lCaptions.Add(lControl.Text)
+                                        If TypeOf lControl Is Label Then lLabels.Add(lControl.Text)
+                                        If TypeOf lControl Is SelUICtrlDDBox Then lDropDowns += 1
+                                        If TypeOf lControl Is TextBox Then lTextBoxes += 1
+                                    Next
+                                    iScreen.cmdCancel.PerformClick()
+                                End Sub)
+        lScreen.ShowDialog()
+
+        lCaptions.Sort()
+        Assert.Equal(New String() {"Common Variables", "Cost Analysis", "Sales Overview (DP_SALES)"}, lCaptions.ToArray())
+        Assert.Equal(9, lLabels.Count)
+        Assert.Contains("Sales organization(*)", lLabels)
+        Assert.Contains("Key date(*)", lLabels)
+        Assert.DoesNotContain("Division", lLabels)
+        Assert.Contains(lLabels, Function(iText) iText.StartsWith("Customers of") AndAlso iText.EndsWith("..."))
+        Assert.Equal(7, lDropDowns)
+        Assert.Equal(2, lTextBoxes)
+    End Sub
+
+    <Fact>
+    Public Sub OkWritesTheShownValuesAndAnswersOk()
+        Dim lVariables As BExVariables = example.Program.CreateContainer()
+        Dim lScreen As New BExVarScreen(lVariables)
+        Answer(Of BExVarScreen)(Sub(iScreen)
+                                    Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZREPORT").Text = "Actual"
+                                    iScreen.cmdOk.PerformClick()
+                                End Sub)
+
+        Assert.Equal(DialogResult.OK, lScreen.ShowDialog())
+        Assert.True(lVariables.Submitted)
+        Assert.Equal("Actual", Values(lVariables, "ZREPORT").Trim())
+        Assert.Equal("I EQ 1000", Values(lVariables, "ZSALESORG"))
+        Assert.Equal("I BT M01 M03", Values(lVariables, "ZMATERIAL"))
+    End Sub
+
+    <Fact>
+    Public Sub CancelAnswersCancelAndChangesNothing()
+        Dim lVariables As BExVariables = example.Program.CreateContainer()
+        Dim lScreen As New BExVarScreen(lVariables)
+        Answer(Of BExVarScreen)(Sub(iScreen)
+                                    Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZREPORT").Text = "Actual"
+                                    iScreen.cmdCancel.PerformClick()
+                                End Sub)
+
+        Assert.Equal(DialogResult.Cancel, lScreen.ShowDialog())
+        Assert.False(lVariables.Submitted)
+        Assert.Equal("I EQ Plan", Values(lVariables, "ZREPORT"))
+    End Sub
+
+End Class
