@@ -9,9 +9,11 @@ Imports com.sap.bi.et.analyzer.api.variables
 ''' </summary>
 Friend Module Helpers
 
+    Private pFailure As Exception
+
     ''' <summary>
     ''' Runs iAction once on the first shown form of type T, from a timer of the UI thread, so a
-    ''' modal dialog can be answered.
+    ''' modal dialog can be answered. A failure closes the form and is thrown by Show.
     ''' </summary>
     Friend Sub Answer(Of T As Form)(ByVal iAction As Action(Of T))
         Dim lTimer As New Timer
@@ -21,13 +23,40 @@ Friend Module Helpers
                                         If TypeOf lForm Is T AndAlso lForm.Visible Then
                                             lTimer.Stop()
                                             lTimer.Dispose()
-                                            iAction(CType(lForm, T))
+                                            Try
+                                                iAction(CType(lForm, T))
+                                            Catch lException As Exception
+                                                pFailure = lException
+                                                lForm.Close()
+                                            End Try
                                             Exit For
                                         End If
                                     Next
                                 End Sub
         lTimer.Start()
     End Sub
+
+    ''' <summary>
+    ''' Shows a form modally, as the host does, and returns its answer; throws what failed in
+    ''' an answer, and closes every form left open after 10 seconds.
+    ''' </summary>
+    Friend Function Show(ByVal iForm As Form) As DialogResult
+        Dim lWatchdog As New Timer
+        lWatchdog.Interval = 10000
+        AddHandler lWatchdog.Tick, Sub()
+                                       lWatchdog.Stop()
+                                       pFailure = New TimeoutException("a dialog stayed open")
+                                       For Each lForm As Form In New ArrayList(Application.OpenForms)
+                                           lForm.Close()
+                                       Next
+                                   End Sub
+        lWatchdog.Start()
+        pFailure = Nothing
+        Dim lResult As DialogResult = iForm.ShowDialog()
+        lWatchdog.Dispose()
+        If pFailure IsNot Nothing Then Throw New Exception("answering a dialog failed", pFailure)
+        Return lResult
+    End Function
 
     ''' <summary>
     ''' Answers Mono's message box by pressing the button with that caption.

@@ -22,7 +22,7 @@ Public Class ScreenTests
                                     Next
                                     iScreen.cmdCancel.PerformClick()
                                 End Sub)
-        lScreen.ShowDialog()
+        Show(lScreen)
 
         lCaptions.Sort()
         Assert.Equal(New String() {"Common Variables", "Cost Analysis", "Sales Overview (DP_SALES)"}, lCaptions.ToArray())
@@ -44,7 +44,7 @@ Public Class ScreenTests
                                     iScreen.cmdOk.PerformClick()
                                 End Sub)
 
-        Assert.Equal(DialogResult.OK, lScreen.ShowDialog())
+        Assert.Equal(DialogResult.OK, Show(lScreen))
         Assert.True(lVariables.Submitted)
         Assert.Equal("Actual", Values(lVariables, "ZREPORT").Trim())
         Assert.Equal("I EQ 1000", Values(lVariables, "ZSALESORG"))
@@ -60,7 +60,7 @@ Public Class ScreenTests
                                     iScreen.cmdCancel.PerformClick()
                                 End Sub)
 
-        Assert.Equal(DialogResult.Cancel, lScreen.ShowDialog())
+        Assert.Equal(DialogResult.Cancel, Show(lScreen))
         Assert.False(lVariables.Submitted)
         Assert.Equal("I EQ Plan", Values(lVariables, "ZREPORT"))
     End Sub
