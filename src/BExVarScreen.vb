@@ -327,6 +327,8 @@ Partial Public NotInheritable Class BExVarScreen
     End Sub
 
     Private Sub cmbVariantList_SelectedValueChanged(ByVal iSender As System.Object, ByVal iEventArgs As System.EventArgs) Handles cmbVariantList.SelectedValueChanged
+        ' Mono raises this with no entry selected when the selected entry is removed.
+        If cmbVariantList.SelectedItem Is Nothing Then Exit Sub
         ' The change baseline is cleared before the variant is applied, so selection events
         ' raised during the rebuild start from an empty comparison.
         lSelectionPrev = New SelSelectedValues("dummy")

@@ -12,15 +12,16 @@ Friend Module Helpers
     Private pFailure As Exception
 
     ''' <summary>
-    ''' Runs iAction once on the first shown form of type T, from a timer of the UI thread, so a
-    ''' modal dialog can be answered. A failure closes the form and is thrown by Show.
+    ''' Runs iAction once on the first shown form of type T (that iWhere takes), from a timer of
+    ''' the UI thread, so a modal dialog can be answered. A failure closes the form and is thrown
+    ''' by Show.
     ''' </summary>
-    Friend Sub Answer(Of T As Form)(ByVal iAction As Action(Of T))
+    Friend Sub Answer(Of T As Form)(ByVal iAction As Action(Of T), Optional ByVal iWhere As Func(Of Form, Boolean) = Nothing)
         Dim lTimer As New Timer
         lTimer.Interval = 50
         AddHandler lTimer.Tick, Sub()
                                     For Each lForm As Form In Application.OpenForms
-                                        If TypeOf lForm Is T AndAlso lForm.Visible Then
+                                        If TypeOf lForm Is T AndAlso lForm.Visible AndAlso (iWhere Is Nothing OrElse iWhere(lForm)) Then
                                             lTimer.Stop()
                                             lTimer.Dispose()
                                             Try
@@ -34,6 +35,16 @@ Friend Module Helpers
                                     Next
                                 End Sub
         lTimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Answers Mono's message box, keeping its text.
+    ''' </summary>
+    Friend Sub AnswerMessageBox(ByVal iAnswer As DialogResult, ByVal eText As Text.StringBuilder)
+        Answer(Of Form)(Sub(iForm)
+                            eText.Append(iForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(iForm))
+                            iForm.DialogResult = iAnswer
+                        End Sub, Function(iForm) iForm.GetType().Name = "MessageBoxForm")
     End Sub
 
     ''' <summary>
@@ -59,22 +70,6 @@ Friend Module Helpers
     End Function
 
     ''' <summary>
-    ''' Answers Mono's message box by pressing the button with that caption.
-    ''' </summary>
-    Friend Sub AnswerMessageBox(ByVal iCaption As String, ByVal eText As Text.StringBuilder)
-        Answer(Of Form)(Sub(iForm)
-                            If iForm.GetType().Name <> "MessageBoxForm" Then
-                                AnswerMessageBox(iCaption, eText)
-                                Return
-                            End If
-                            eText.Append(iForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(iForm))
-                            For Each lControl As Control In iForm.Controls
-                                If TypeOf lControl Is Button AndAlso lControl.Text.Replace("&", "") = iCaption Then CType(lControl, Button).PerformClick()
-                            Next
-                        End Sub)
-    End Sub
-
-    ''' <summary>
     ''' The control of type T whose Tag is the variable with that name.
     ''' </summary>
     Friend Function Row(Of T As Control)(ByVal iParent As Control, ByVal iName As String) As T
@@ -92,14 +87,14 @@ Friend Module Helpers
     End Function
 
     ''' <summary>
-    ''' The values of a variable as "sign op low high" lines.
+    ''' The values of a variable as "sign op low high", joined by "|".
     ''' </summary>
     Friend Function Values(ByVal iVariables As BExVariables, ByVal iName As String) As String
-        Dim lLines As New ArrayList
+        Dim lLines As New List(Of String)
         For Each lValue As BExValue In Variable(iVariables, iName).VariableValues
             lLines.Add(Trim(lValue.GetValue.Sign & " " & lValue.GetValue.Operator & " " & lValue.GetValue.LowInt & " " & lValue.GetValue.HighInt))
         Next
-        Return String.Join("|", CType(lLines.ToArray(GetType(String)), String()))
+        Return String.Join("|", lLines)
     End Function
 
     ''' <summary>
@@ -116,7 +111,7 @@ Friend Module Helpers
     End Sub
 
     ''' <summary>
-    ''' Opens a dropdown's list and returns what it lists.
+    ''' Opens a dropdown's list and returns it.
     ''' </summary>
     Friend Function OpenList(ByVal iDropDown As Control) As ComboBox
         Dim lComboBox As ComboBox = CType(iDropDown.Controls(0), ComboBox)
@@ -146,6 +141,21 @@ Friend Module Helpers
 
     Friend Function Shown(ByVal iDropDown As Control) As String
         Return iDropDown.Controls(0).Text
+    End Function
+
+    ''' <summary>
+    ''' Chooses the combo box entry shown as that text.
+    ''' </summary>
+    Friend Sub Choose(ByVal iComboBox As ComboBox, ByVal iText As String)
+        iComboBox.SelectedIndex = Entries(iComboBox).IndexOf(iText)
+    End Sub
+
+    Friend Function Entries(ByVal iComboBox As ComboBox) As List(Of String)
+        Dim lEntries As New List(Of String)
+        For Each lItem As Object In iComboBox.Items
+            lEntries.Add(lItem.ToString())
+        Next
+        Return lEntries
     End Function
 
 End Module
