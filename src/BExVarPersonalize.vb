@@ -112,7 +112,7 @@ Public NotInheritable Class BExVarPersonalize
                             ' Values are joined with a leading ";", and the first character is
                             ' removed at the end. For example, values A and B give ";A;B", which
                             ' displays as "A;B".
-                            lNewText = ";" & lNewText & lSelectedValue.ValueLowText & " - " & lSelectedValue.ValueHighText
+                            lNewText = lNewText & ";" & lSelectedValue.ValueLowText & " - " & lSelectedValue.ValueHighText
                         Else
                             If lSelectedValue.ValueLowText Is Nothing OrElse lSelectedValue.ValueLowText = "" Then
                                 lNewText = lNewText & ";" & CStr(lSelectedValue.ValueLowInt)
@@ -284,12 +284,12 @@ Public NotInheritable Class BExVarPersonalize
                     ' for the two Ext-capable selection types, internal keys for the rest.
                     If lSelectedValue.ValueLowText = "" Or lSelectedValue.ValueHighText = "" Then
                         If iVariable.ParameterSelection = BExVariable.VariableParameterSelection.NoExtPossible Or iVariable.ParameterSelection = BExVariable.VariableParameterSelection.ParametersPossible Then
-                            lNewText = ";" & lNewText & lSelectedValue.ValueLowExtNC & " - " & lSelectedValue.ValueHighExtNC
+                            lNewText = lNewText & ";" & lSelectedValue.ValueLowExtNC & " - " & lSelectedValue.ValueHighExtNC
                         Else
-                            lNewText = ";" & lNewText & lSelectedValue.ValueLowInt & " - " & lSelectedValue.ValueHighInt
+                            lNewText = lNewText & ";" & lSelectedValue.ValueLowInt & " - " & lSelectedValue.ValueHighInt
                         End If
                     Else
-                        lNewText = ";" & lNewText & lSelectedValue.ValueLowText & " - " & lSelectedValue.ValueHighText
+                        lNewText = lNewText & ";" & lSelectedValue.ValueLowText & " - " & lSelectedValue.ValueHighText
                     End If
                 Else
                     If lSelectedValue.ValueLowText = "" Then
@@ -309,8 +309,8 @@ Public NotInheritable Class BExVarPersonalize
     End Function
 
     ''' <summary>
-    ''' Values are joined with "," here but with ";" in the other display builders. For example, A
-    ''' and B give ",A,B", which displays as "A,B".
+    ''' Single values are joined with "," here, ranges with ";" as in the other display builders.
+    ''' For example, A and B give ",A,B", which displays as "A,B".
     ''' </summary>
     Private Function GetValues(ByVal iVariable As BExVariable) As String
 
@@ -319,7 +319,7 @@ Public NotInheritable Class BExVarPersonalize
 
         For Each lValue In iVariable.VariableValues
             If lValue.GetValue.[Operator] = "BT" Then
-                lNewText = ";" & lNewText & lValue.GetValue.VarLowText & " - " & lValue.GetValue.VarHighText
+                lNewText = lNewText & ";" & lValue.GetValue.VarLowText & " - " & lValue.GetValue.VarHighText
             Else
                 If lValue.GetValue.VarLowText Is Nothing OrElse lValue.GetValue.VarLowText = "" Then
                     lNewText = lNewText & "," & CStr(lValue.GetValue.LowInt)
@@ -504,10 +504,10 @@ Public NotInheritable Class BExVarPersonalize
     End Function
 
     ''' <summary>
-    ''' This is bound to the label's DoubleClick, and it relies on pSelectedItem and pX recorded by
+    ''' This is bound to the list's DoubleClick, and it relies on pSelectedItem and pX recorded by
     ''' the list's MouseDown.
     ''' </summary>
-    Private Sub ltvPersonalizedVariables_DoubleClick(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles lblPersonalizedVariables.DoubleClick
+    Private Sub ltvPersonalizedVariables_DoubleClick(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles ltvPersonalizedVariables.DoubleClick
 
         Dim lX As Integer = pX
         Dim llb As Integer = 0
@@ -516,7 +516,7 @@ Public NotInheritable Class BExVarPersonalize
         Dim lVariable As BExVariable
 
         lVariable = CType(pSelectedItem.Tag, VariableSelections).Variable
-        If Not (Not lVariable.VarType = BExVariable.VariableType.[Date] Or Not lVariable.VarType = BExVariable.VariableType.Interval) Then
+        If lVariable.VarType = BExVariable.VariableType.[Date] Or lVariable.VarType = BExVariable.VariableType.Interval Then
             For x = 0 To ltvPersonalizedVariables.Columns.Count - 1
                 If lX > llb AndAlso lX < lub Then
                     pSubItemSelected = x
@@ -524,14 +524,14 @@ Public NotInheritable Class BExVarPersonalize
                     Exit For
                 End If
                 llb = lub
-                lub = lub + ltvPersonalizedVariables.Columns(x).Width
+                If x + 1 < ltvPersonalizedVariables.Columns.Count Then lub = lub + ltvPersonalizedVariables.Columns(x + 1).Width
             Next
             ' Column 0 holds the description and never opens the editor.
             If Not pSubItemSelected = 0 Then
                 txtValue.Size = New Size(ltvPersonalizedVariables.Columns(pSubItemSelected).Width, pSelectedItem.Bounds.Bottom - pSelectedItem.Bounds.Top)
-                ' The editor is placed over the clicked cell, offset by the list's position and
-                ' the item's row.
-                txtValue.Location = New Point(ltvPersonalizedVariables.Location.X + llb, ltvPersonalizedVariables.Location.Y + pSelectedItem.Bounds.Y)
+                ' The editor is placed over the clicked cell, offset by the list's position in
+                ' its panel, the panel's position on the form and the item's row.
+                txtValue.Location = New Point(pnlRight.Location.X + ltvPersonalizedVariables.Location.X + llb, pnlRight.Location.Y + ltvPersonalizedVariables.Location.Y + pSelectedItem.Bounds.Y)
                 txtValue.Show()
                 txtValue.Text = pSubItemText
                 txtValue.SelectAll()
@@ -670,8 +670,8 @@ Public NotInheritable Class BExVarPersonalize
     End Function
 
     Private Sub SetToolTip()
-        ttpPersonalizeVariables.SetToolTip(Me.cmdMoveLeft, BExVariableTexts.MoveSelectedVariableToPersonalizedVariableCollection)
-        ttpPersonalizeVariables.SetToolTip(Me.cmdMoveRight, BExVariableTexts.MovePersonalizedVariableToAvailableVariableCollection)
+        ttpPersonalizeVariables.SetToolTip(Me.cmdMoveLeft, BExVariableTexts.MovePersonalizedVariableToAvailableVariableCollection)
+        ttpPersonalizeVariables.SetToolTip(Me.cmdMoveRight, BExVariableTexts.MoveSelectedVariableToPersonalizedVariableCollection)
         ' This tooltip is attached to the form itself.
         ttpPersonalizeVariables.SetToolTip(Me, BExVariableTexts.DisplayTechnicalNamesAndDescriptions)
     End Sub
@@ -703,8 +703,7 @@ Public NotInheritable Class BExVarPersonalize
     Private Sub txtValue_KeyPress(ByVal iSender As Object, ByVal iEventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtValue.KeyPress
         ' Enter commits the edited text to the cell recorded on double-click.
         If iEventArgs.KeyChar = Chr(Keys.Enter) Then
-            pSelectedItem.SubItems(pSubItemSelected).Text = txtValue.Text
-            txtValue.Hide()
+            CommitValue()
         End If
         If iEventArgs.KeyChar = Chr(Keys.Escape) Then
             txtValue.Hide()
@@ -715,7 +714,25 @@ Public NotInheritable Class BExVarPersonalize
     ''' Losing focus also commits the text.
     ''' </summary>
     Private Sub txtValue_LostFocus(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles txtValue.LostFocus
+        CommitValue()
+    End Sub
+
+    ''' <summary>
+    ''' Puts the edited text into the cell and, as its low text, into the first selection of the
+    ''' item's variable, which cmdOk_Click saves; a variable without one gets one.
+    ''' </summary>
+    Private Sub CommitValue()
+        Dim lVariableSelections As VariableSelections = CType(pSelectedItem.Tag, VariableSelections)
+
         pSelectedItem.SubItems(pSubItemSelected).Text = txtValue.Text
+        If lVariableSelections.Selections Is Nothing Then lVariableSelections.Selections = New SelSelectedValues("dummy")
+        If lVariableSelections.Selections.Count = 0 Then
+            lVariableSelections.Selections.Add(lVariableSelections.Selections.CreateSelectedValue())
+            lVariableSelections.Selections(0).ValueSign = "I"
+            lVariableSelections.Selections(0).ValueOperator = "EQ"
+        End If
+        lVariableSelections.Selections(0).ValueLowText = txtValue.Text
+        pSelectedItem.Tag = lVariableSelections
         txtValue.Hide()
     End Sub
 
