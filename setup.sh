@@ -9,7 +9,11 @@ if [ -n "$missing" ]; then
 fi
 if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:97
-  pgrep -f "Xvfb :97" >/dev/null || { Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 & sleep 2; }
+  if ! pgrep -f "Xvfb :97" >/dev/null; then
+    rm -f /tmp/.X97-lock /tmp/.X11-unix/X97
+    Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 &
+    sleep 2
+  fi
 fi
 export MONO_IOMAP=all
 export TEMP="${TEMP:-/tmp}"

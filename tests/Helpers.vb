@@ -1,5 +1,6 @@
 Imports System.Reflection
 Imports com.sap.bi.et.analyzer.api.variables
+Imports com.sap.bi.et.analyzer.variablescreen
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -67,6 +68,15 @@ Friend Module Helpers
         lWatchdog.Dispose()
         If pFailure IsNot Nothing Then Throw New Exception("answering a dialog failed", pFailure)
         Return lResult
+    End Function
+
+    ''' <summary>
+    ''' Shows the screen on the variables as the host does, runs iAction on it once it shows and
+    ''' returns its answer; iAction, or the screen itself, closes it.
+    ''' </summary>
+    Friend Function ShowScreen(ByVal iVariables As BExVariables, ByVal iAction As Action(Of BExVarScreen)) As DialogResult
+        Answer(Of BExVarScreen)(iAction)
+        Return Show(New BExVarScreen(iVariables))
     End Function
 
     ''' <summary>

@@ -15,14 +15,12 @@ Public Class PersonalizeTests
     Private Function Personalize(ByVal iAction As Action(Of BExVarPersonalize), Optional ByVal iCheck As Action(Of BExVarScreen) = Nothing, _
                                  Optional ByVal iVariables As BExVariables = Nothing) As BExVariables
         Dim lVariables As BExVariables = If(iVariables, example.Program.CreateContainer())
-        Dim lScreen As New BExVarScreen(lVariables)
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    Answer(Of BExVarPersonalize)(iAction)
-                                    iScreen.cmdPersonalize.PerformClick()
-                                    If iCheck IsNot Nothing Then iCheck(iScreen)
-                                    iScreen.cmdCancel.PerformClick()
-                                End Sub)
-        Show(lScreen)
+        ShowScreen(lVariables, Sub(iScreen)
+                                   Answer(Of BExVarPersonalize)(iAction)
+                                   iScreen.cmdPersonalize.PerformClick()
+                                   If iCheck IsNot Nothing Then iCheck(iScreen)
+                                   iScreen.cmdCancel.PerformClick()
+                               End Sub)
         Return lVariables
     End Function
 

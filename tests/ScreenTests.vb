@@ -65,4 +65,20 @@ Public Class ScreenTests
         Assert.Equal("I EQ Plan", Values(lVariables, "ZREPORT"))
     End Sub
 
+    ''' <summary>
+    ''' The help button is hidden; its click asks for the documentation address, and failing to
+    ''' open it leaves the screen as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub HelpIsHiddenAndAFailureToOpenItKeepsTheScreen()
+        Dim lKept As Boolean
+        ShowScreen(example.Program.CreateContainer(), Sub(iScreen)
+                                                          Assert.False(iScreen.cmdHelp.Visible)
+                                                          Raise(iScreen.cmdHelp, "OnClick")
+                                                          lKept = iScreen.Visible AndAlso iScreen.DialogResult = DialogResult.None
+                                                          iScreen.cmdCancel.PerformClick()
+                                                      End Sub)
+        Assert.True(lKept)
+    End Sub
+
 End Class

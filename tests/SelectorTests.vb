@@ -12,12 +12,10 @@ Public Class SelectorTests
     ''' </summary>
     Private Function OkAfter(ByVal iAction As Action(Of BExVarScreen)) As BExVariables
         Dim lVariables As BExVariables = example.Program.CreateContainer()
-        Dim lScreen As New BExVarScreen(lVariables)
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    iAction(iScreen)
-                                    iScreen.cmdOk.PerformClick()
-                                End Sub)
-        Assert.Equal(DialogResult.OK, Show(lScreen))
+        Assert.Equal(DialogResult.OK, ShowScreen(lVariables, Sub(iScreen)
+                                                                 iAction(iScreen)
+                                                                 iScreen.cmdOk.PerformClick()
+                                                             End Sub))
         Return lVariables
     End Function
 

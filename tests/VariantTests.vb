@@ -14,12 +14,10 @@ Public Class VariantTests
     ''' </summary>
     Private Function Screen(ByVal iAction As Action(Of BExVarScreen)) As BExVariables
         Dim lVariables As BExVariables = example.Program.CreateContainer()
-        Dim lScreen As New BExVarScreen(lVariables)
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    iAction(iScreen)
-                                    iScreen.cmdCancel.PerformClick()
-                                End Sub)
-        Show(lScreen)
+        ShowScreen(lVariables, Sub(iScreen)
+                                   iAction(iScreen)
+                                   iScreen.cmdCancel.PerformClick()
+                               End Sub)
         Return lVariables
     End Function
 
