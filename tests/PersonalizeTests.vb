@@ -51,6 +51,32 @@ Public Class PersonalizeTests
     End Sub
 
     <Fact>
+    Public Sub CancelChangesNothing()
+        Dim lVariables As BExVariables = Personalize(Sub(iDialog)
+                                                         Item(iDialog.ltvAvailableVariables, "ZSALESORG")
+                                                         iDialog.cmdMoveRight.PerformClick()
+                                                         iDialog.chkShowInVarScreen.Checked = True
+                                                         iDialog.cmdCancel.PerformClick()
+                                                     End Sub)
+        Assert.Equal(BExVariable.VariablePersonalization.NotPersonalized, Variable(lVariables, "ZSALESORG").Personalized)
+        Assert.False(lVariables.Application.Properties.ShowPersVariables)
+    End Sub
+
+    <Fact>
+    Public Sub TheKeyTextControlRelabelsTheDescriptions()
+        Dim lLabels As New List(Of String)
+        Personalize(Sub(iDialog)
+                        For Each lIdx As Integer In New Integer() {1, 2, 3, 0}
+                            iDialog.BExTechTextDisplay1.tblTechButton.DropDownMenu.MenuItems(lIdx).PerformClick()
+                            lLabels.Add(Item(iDialog.ltvPersonalizedVariables, "ZDIVISION").SubItems(0).Text)
+                        Next
+                        lLabels.Add(Item(iDialog.ltvAvailableVariables, "ZSALESORG").SubItems(0).Text)
+                        iDialog.cmdCancel.PerformClick()
+                    End Sub)
+        Assert.Equal(New String() {"ZDIVISION", "Division [ZDIVISION]", "[ZDIVISION] Division", "Division", "Sales organization"}, lLabels)
+    End Sub
+
+    <Fact>
     Public Sub MovingAVariableBackUnpersonalizesIt()
         Dim lShown As Boolean
         Dim lToolTips As New List(Of String)
