@@ -26,15 +26,13 @@ Public Class CheckTests
     Public Sub CheckWithAnEmptyMandatoryVariableShowsOneErrorAndTheScreenStays()
         Dim lMessages As New List(Of String)
         Dim lStays As Boolean
-        Dim lScreen As New BExVarScreen(example.Program.CreateContainer())
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "")
-                                    CollectErrors(lMessages)
-                                    iScreen.cmdCheck.PerformClick()
-                                    lStays = iScreen.Visible AndAlso Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG") IsNot Nothing
-                                    iScreen.cmdCancel.PerformClick()
-                                End Sub)
-        Show(lScreen)
+        ShowScreen(example.Program.CreateContainer(), Sub(iScreen)
+                                                          Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "")
+                                                          CollectErrors(lMessages)
+                                                          iScreen.cmdCheck.PerformClick()
+                                                          lStays = iScreen.Visible AndAlso Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG") IsNot Nothing
+                                                          iScreen.cmdCancel.PerformClick()
+                                                      End Sub)
         Assert.Equal(New String() {"Variable 'Sales organization' needs a value"}, lMessages)
         Assert.True(lStays)
     End Sub
@@ -43,17 +41,15 @@ Public Class CheckTests
     Public Sub OkWithAWrongValueStaysAndOkAfterCorrectingItAnswersOk()
         Dim lVariables As BExVariables = example.Program.CreateContainer()
         Dim lMessages As New List(Of String)
-        Dim lScreen As New BExVarScreen(lVariables)
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "9999")
-                                    CollectErrors(lMessages)
-                                    iScreen.cmdOk.PerformClick()
-                                    Assert.Equal(DialogResult.None, iScreen.DialogResult)
-                                    Assert.False(lVariables.Submitted)
-                                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "3000")
-                                    iScreen.cmdOk.PerformClick()
-                                End Sub)
-        Assert.Equal(DialogResult.OK, Show(lScreen))
+        Assert.Equal(DialogResult.OK, ShowScreen(lVariables, Sub(iScreen)
+                                                                 Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "9999")
+                                                                 CollectErrors(lMessages)
+                                                                 iScreen.cmdOk.PerformClick()
+                                                                 Assert.Equal(DialogResult.None, iScreen.DialogResult)
+                                                                 Assert.False(lVariables.Submitted)
+                                                                 Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "3000")
+                                                                 iScreen.cmdOk.PerformClick()
+                                                             End Sub))
         Assert.Equal(New String() {"Value '9999' does not exist for variable 'Sales organization'"}, lMessages)
         Assert.True(lVariables.Submitted)
         Assert.Equal("I EQ 3000", Values(lVariables, "ZSALESORG"))
@@ -67,22 +63,20 @@ Public Class CheckTests
     Public Sub EachCheckRuleGivesOneErrorAndAPassingCheckNone()
         Dim lVariables As BExVariables = example.Program.CreateContainer()
         Dim lMessages As New List(Of String)
-        Dim lScreen As New BExVarScreen(lVariables)
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZCUSTOMER"), "C100;C900")
-                                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZMATERIAL"), "M01 - M09")
-                                    Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZRATE").Text = "abc"
-                                    CollectErrors(lMessages)
-                                    iScreen.cmdCheck.PerformClick()
-                                    Assert.All(lVariables.Messages.Cast(Of BExMessage), Sub(iMessage) Assert.Equal(BExMessage.MessageType.Error, iMessage.MsgTy))
-                                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZCUSTOMER"), "C100")
-                                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZMATERIAL"), "M01 - M02")
-                                    Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZRATE").Text = "2.5"
-                                    iScreen.cmdCheck.PerformClick()
-                                    Assert.Equal(0, lVariables.Messages.Count)
-                                    iScreen.cmdCancel.PerformClick()
-                                End Sub)
-        Show(lScreen)
+        ShowScreen(lVariables, Sub(iScreen)
+                                   Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZCUSTOMER"), "C100;C900")
+                                   Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZMATERIAL"), "M01 - M09")
+                                   Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZRATE").Text = "abc"
+                                   CollectErrors(lMessages)
+                                   iScreen.cmdCheck.PerformClick()
+                                   Assert.All(lVariables.Messages.Cast(Of BExMessage), Sub(iMessage) Assert.Equal(BExMessage.MessageType.Error, iMessage.MsgTy))
+                                   Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZCUSTOMER"), "C100")
+                                   Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZMATERIAL"), "M01 - M02")
+                                   Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZRATE").Text = "2.5"
+                                   iScreen.cmdCheck.PerformClick()
+                                   Assert.Equal(0, lVariables.Messages.Count)
+                                   iScreen.cmdCancel.PerformClick()
+                               End Sub)
         lMessages.Sort()
         Assert.Equal(New String() {"Value 'abc' of variable 'Exchange rate' is not a number", _
                                    "Value 'C900' does not exist for variable 'Customers of the sales organization in the selected business period'", _
@@ -93,21 +87,19 @@ Public Class CheckTests
     Public Sub DoubleClickingAMessageWritesItsLongTextToTemp()
         Dim lMessages As New List(Of String)
         Dim lBefore As New List(Of String)(IO.Directory.GetFiles(Environment.GetEnvironmentVariable("TEMP"), "BExError_*.html"))
-        Dim lScreen As New BExVarScreen(example.Program.CreateContainer())
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZRATE").Text = "abc"
-                                    CollectErrors(lMessages, Sub(iErrors)
-                                                                 iErrors.lstErrors.Items(0).Selected = True
-                                                                 Try
-                                                                     Raise(iErrors.lstErrors, "OnDoubleClick")
-                                                                 Catch lException As Reflection.TargetInvocationException When TypeOf lException.InnerException Is ComponentModel.Win32Exception
-                                                                     ' Mono cannot open a document with its associated program.
-                                                                 End Try
-                                                             End Sub)
-                                    iScreen.cmdCheck.PerformClick()
-                                    iScreen.cmdCancel.PerformClick()
-                                End Sub)
-        Show(lScreen)
+        ShowScreen(example.Program.CreateContainer(), Sub(iScreen)
+                                                          Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZRATE").Text = "abc"
+                                                          CollectErrors(lMessages, Sub(iErrors)
+                                                                                       iErrors.lstErrors.Items(0).Selected = True
+                                                                                       Try
+                                                                                           Raise(iErrors.lstErrors, "OnDoubleClick")
+                                                                                       Catch lException As Reflection.TargetInvocationException When TypeOf lException.InnerException Is ComponentModel.Win32Exception
+                                                                                           ' Mono cannot open a document with its associated program.
+                                                                                       End Try
+                                                                                   End Sub)
+                                                          iScreen.cmdCheck.PerformClick()
+                                                          iScreen.cmdCancel.PerformClick()
+                                                      End Sub)
         Dim lNew As New List(Of String)(IO.Directory.GetFiles(Environment.GetEnvironmentVariable("TEMP"), "BExError_*.html"))
         lNew.RemoveAll(Function(iFile) lBefore.Contains(iFile))
         Assert.Single(lNew)

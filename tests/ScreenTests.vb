@@ -9,20 +9,18 @@ Public Class ScreenTests
 
     <Fact>
     Public Sub OpenShowsOneRowPerShownVariableInCaptionedBoxes()
-        Dim lScreen As New BExVarScreen(example.Program.CreateContainer())
         Dim lCaptions As New List(Of String)
         Dim lLabels As New List(Of String)
         Dim lDropDowns, lTextBoxes As Integer
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    For Each lControl As Control In iScreen.pnlAreaMiddle.Controls
-                                        If TypeOf lControl Is GroupBox AndAlso lControl.Visible Then lCaptions.Add(lControl.Text)
-                                        If TypeOf lControl Is Label Then lLabels.Add(lControl.Text)
-                                        If TypeOf lControl Is SelUICtrlDDBox Then lDropDowns += 1
-                                        If TypeOf lControl Is TextBox Then lTextBoxes += 1
-                                    Next
-                                    iScreen.cmdCancel.PerformClick()
-                                End Sub)
-        Show(lScreen)
+        ShowScreen(example.Program.CreateContainer(), Sub(iScreen)
+                                                          For Each lControl As Control In iScreen.pnlAreaMiddle.Controls
+                                                              If TypeOf lControl Is GroupBox AndAlso lControl.Visible Then lCaptions.Add(lControl.Text)
+                                                              If TypeOf lControl Is Label Then lLabels.Add(lControl.Text)
+                                                              If TypeOf lControl Is SelUICtrlDDBox Then lDropDowns += 1
+                                                              If TypeOf lControl Is TextBox Then lTextBoxes += 1
+                                                          Next
+                                                          iScreen.cmdCancel.PerformClick()
+                                                      End Sub)
 
         lCaptions.Sort()
         Assert.Equal(New String() {"Common Variables", "Cost Analysis", "Sales Overview (DP_SALES)"}, lCaptions.ToArray())
@@ -38,13 +36,10 @@ Public Class ScreenTests
     <Fact>
     Public Sub OkWritesTheShownValuesAndAnswersOk()
         Dim lVariables As BExVariables = example.Program.CreateContainer()
-        Dim lScreen As New BExVarScreen(lVariables)
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZREPORT").Text = "Actual"
-                                    iScreen.cmdOk.PerformClick()
-                                End Sub)
-
-        Assert.Equal(DialogResult.OK, Show(lScreen))
+        Assert.Equal(DialogResult.OK, ShowScreen(lVariables, Sub(iScreen)
+                                                                 Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZREPORT").Text = "Actual"
+                                                                 iScreen.cmdOk.PerformClick()
+                                                             End Sub))
         Assert.True(lVariables.Submitted)
         Assert.Equal("Actual", Values(lVariables, "ZREPORT").Trim())
         Assert.Equal("I EQ 1000", Values(lVariables, "ZSALESORG"))
@@ -54,13 +49,10 @@ Public Class ScreenTests
     <Fact>
     Public Sub CancelAnswersCancelAndChangesNothing()
         Dim lVariables As BExVariables = example.Program.CreateContainer()
-        Dim lScreen As New BExVarScreen(lVariables)
-        Answer(Of BExVarScreen)(Sub(iScreen)
-                                    Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZREPORT").Text = "Actual"
-                                    iScreen.cmdCancel.PerformClick()
-                                End Sub)
-
-        Assert.Equal(DialogResult.Cancel, Show(lScreen))
+        Assert.Equal(DialogResult.Cancel, ShowScreen(lVariables, Sub(iScreen)
+                                                                     Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZREPORT").Text = "Actual"
+                                                                     iScreen.cmdCancel.PerformClick()
+                                                                 End Sub))
         Assert.False(lVariables.Submitted)
         Assert.Equal("I EQ Plan", Values(lVariables, "ZREPORT"))
     End Sub
