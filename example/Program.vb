@@ -8,6 +8,22 @@ Imports com.sap.bi.et.analyzer.variablescreen
 ''' </summary>
 Public Module Program
 
+    ''' <summary>
+    ''' The master data of the InfoObjects: InfoObject, key and text.
+    ''' </summary>
+    Private ReadOnly pMasterData As String()() = { _
+        New String() {"0SALESORG", "1000", "Germany"}, New String() {"0SALESORG", "2000", "France"}, New String() {"0SALESORG", "3000", "Spain"}, _
+        New String() {"0MATERIAL", "M01", "Bolts"}, New String() {"0MATERIAL", "M02", "Nuts"}, New String() {"0MATERIAL", "M03", "Screws"}, _
+        New String() {"0CUSTOMER", "C100", "Miller Ltd."}, New String() {"0CUSTOMER", "C200", "Baker Inc."}, _
+        New String() {"0PLANT", "P100", "Hamburg"}, New String() {"0PLANT", "P200", "Lyon"}, _
+        New String() {"0DIVISION", "D1", "Retail"}, New String() {"0DIVISION", "D2", "Wholesale"}}
+
+    ''' <summary>
+    ''' The nodes of the cost center hierarchy: key and text.
+    ''' </summary>
+    Private ReadOnly pNodes As String()() = { _
+        New String() {"CC_ALL", "All cost centers"}, New String() {"CC_ADMIN", "Administration"}, New String() {"CC_SALES", "Sales"}}
+
     Public Sub Main()
         Dim lVariables As BExVariables = CreateContainer()
         Dim lScreen As New BExVarScreen(lVariables)
@@ -42,12 +58,7 @@ Public Module Program
         AddVariable(lVariables, "ZREPORT", "Report title", "H2", "Cost Analysis", 9, "", BExVariable.VariableType.Text, BExVariable.VariableParameterSelection.Single, BExVariable.VariableEntryType.Optional, "Plan")
         AddVariable(lVariables, "ZRATE", "Exchange rate", "H0", "", 10, "", BExVariable.VariableType.Formula, BExVariable.VariableParameterSelection.Single, BExVariable.VariableEntryType.Optional, "1.5")
 
-        For Each lEntry As String() In New String()() { _
-            New String() {"0SALESORG", "1000", "Germany"}, New String() {"0SALESORG", "2000", "France"}, New String() {"0SALESORG", "3000", "Spain"}, _
-            New String() {"0MATERIAL", "M01", "Bolts"}, New String() {"0MATERIAL", "M02", "Nuts"}, New String() {"0MATERIAL", "M03", "Screws"}, _
-            New String() {"0CUSTOMER", "C100", "Miller Ltd."}, New String() {"0CUSTOMER", "C200", "Baker Inc."}, _
-            New String() {"0PLANT", "P100", "Hamburg"}, New String() {"0PLANT", "P200", "Lyon"}, _
-            New String() {"0DIVISION", "D1", "Retail"}, New String() {"0DIVISION", "D2", "Wholesale"}}
+        For Each lEntry As String() In pMasterData
             BExVariables.AddMasterData(lEntry(0), lEntry(1), lEntry(2))
         Next
         Dim lHierarchy As New BExVariables.ActiveHierarchy
@@ -56,9 +67,9 @@ Public Module Program
         lHierarchy.HierDate = "20260101"
         lHierarchy.HierSID = 17
         BExVariables.AddHierarchy("0COSTCENTER", lHierarchy)
-        BExVariables.AddHierarchyNode("CC_STANDARD", "CC_ALL", "All cost centers")
-        BExVariables.AddHierarchyNode("CC_STANDARD", "CC_ADMIN", "Administration")
-        BExVariables.AddHierarchyNode("CC_STANDARD", "CC_SALES", "Sales")
+        For Each lEntry As String() In pNodes
+            BExVariables.AddHierarchyNode("CC_STANDARD", lEntry(0), lEntry(1))
+        Next
 
         ' The stored variant holds France; the current value is Germany again.
         SetValue(lVariables, "ZSALESORG", "2000")
@@ -88,7 +99,7 @@ Public Module Program
     End Function
 
     ''' <summary>
-    ''' One value, or a range where a high key is given.
+    ''' One value, or a range where a high key is given, with the texts the server gives them.
     ''' </summary>
     Private Sub SetValue(ByVal iVariables As BExVariables, ByVal iName As String, ByVal ParamArray iKeys() As String)
         For Each lVariable As BExVariable In iVariables
@@ -100,14 +111,29 @@ Public Module Program
                 lValue.Operator = If(iKeys.Length > 1, "BT", "EQ")
                 lValue.LowInt = iKeys(0)
                 lValue.VarLowExt = iKeys(0)
+                lValue.VarLowText = TextOf(lVariable, iKeys(0))
                 If iKeys.Length > 1 Then
                     lValue.HighInt = iKeys(1)
                     lValue.VarHighExt = iKeys(1)
+                    lValue.VarHighText = TextOf(lVariable, iKeys(1))
                 End If
                 lVariable.VariableValues.RemoveAll()
                 lVariable.VariableValues.AddValue(lValue)
             End If
         Next
     End Sub
+
+    ''' <summary>
+    ''' The master data or node text of a key; a date, a text or a number is its own text.
+    ''' </summary>
+    Private Function TextOf(ByVal iVariable As BExVariable, ByVal iKey As String) As String
+        For Each lEntry As String() In pMasterData
+            If lEntry(0) = iVariable.ObjectName AndAlso lEntry(1) = iKey Then Return lEntry(2)
+        Next
+        For Each lEntry As String() In pNodes
+            If iVariable.VarType = BExVariable.VariableType.HierarchyNode AndAlso lEntry(0) = iKey Then Return lEntry(1)
+        Next
+        Return iKey
+    End Function
 
 End Module

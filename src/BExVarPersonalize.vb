@@ -718,20 +718,20 @@ Public NotInheritable Class BExVarPersonalize
     End Sub
 
     ''' <summary>
-    ''' Puts the edited text into the cell and, as its low text, into the first selection of the
-    ''' item's variable, which cmdOk_Click saves; a variable without one gets one.
+    ''' Puts the edited text into the cell and, as value and text, into a new selection on the
+    ''' item's Tag, which cmdOk_Click saves; the screen's selections stay as they are until then.
     ''' </summary>
     Private Sub CommitValue()
         Dim lVariableSelections As VariableSelections = CType(pSelectedItem.Tag, VariableSelections)
+        Dim lSelectedValue As ISelFullSelectedValue = New SelSelectedValue
 
         pSelectedItem.SubItems(pSubItemSelected).Text = txtValue.Text
-        If lVariableSelections.Selections Is Nothing Then lVariableSelections.Selections = New SelSelectedValues("dummy")
-        If lVariableSelections.Selections.Count = 0 Then
-            lVariableSelections.Selections.Add(lVariableSelections.Selections.CreateSelectedValue())
-            lVariableSelections.Selections(0).ValueSign = "I"
-            lVariableSelections.Selections(0).ValueOperator = "EQ"
-        End If
-        lVariableSelections.Selections(0).ValueLowText = txtValue.Text
+        lSelectedValue.ValueSign = "I"
+        lSelectedValue.ValueOperator = "EQ"
+        lSelectedValue.ValueLowInt = txtValue.Text
+        lSelectedValue.ValueLowText = txtValue.Text
+        lVariableSelections.Selections = New SelSelectedValues("dummy")
+        lVariableSelections.Selections.Add(lSelectedValue)
         pSelectedItem.Tag = lVariableSelections
         txtValue.Hide()
     End Sub

@@ -78,8 +78,36 @@ Namespace com.sap.bi.et.selector.api
 
         Public Property ValueSign As String Implements ISelFullSelectedValue.ValueSign
         Public Property ValueOperator As String Implements ISelFullSelectedValue.ValueOperator
+        Private pValueLowInt As String
+        Private pValueHighInt As String
+
+        ''' <summary>
+        ''' There is no conversion here: an internal value set is also the NC and external value,
+        ''' until those are set themselves.
+        ''' </summary>
         Public Property ValueLowInt As String Implements ISelFullSelectedValue.ValueLowInt
+            Get
+                Return pValueLowInt
+            End Get
+            Set(ByVal Value As String)
+                pValueLowInt = Value
+                ValueLowIntNC = Value
+                ValueLowExt = Value
+                ValueLowExtNC = Value
+            End Set
+        End Property
+
         Public Property ValueHighInt As String Implements ISelFullSelectedValue.ValueHighInt
+            Get
+                Return pValueHighInt
+            End Get
+            Set(ByVal Value As String)
+                pValueHighInt = Value
+                ValueHighIntNC = Value
+                ValueHighExt = Value
+                ValueHighExtNC = Value
+            End Set
+        End Property
         Public Property ValueLowIntNC As String Implements ISelFullSelectedValue.ValueLowIntNC
         Public Property ValueHighIntNC As String Implements ISelFullSelectedValue.ValueHighIntNC
         Public Property ValueLowExt As String Implements ISelFullSelectedValue.ValueLowExt
@@ -277,16 +305,10 @@ Namespace com.sap.bi.et.selector.api
             lValue.ValueSign = "I"
             lValue.ValueOperator = If(iHigh Is Nothing, "EQ", "BT")
             lValue.ValueLowInt = iLow
-            lValue.ValueLowIntNC = iLow
-            lValue.ValueLowExt = iLow
-            lValue.ValueLowExtNC = iLow
             lValue.ValueLowText = CStr(lValues(iLow))
             lValue.LowFlag = SELTLowHighFlag.FLAG_NOT_INITIAL
             If iHigh IsNot Nothing Then
                 lValue.ValueHighInt = iHigh
-                lValue.ValueHighIntNC = iHigh
-                lValue.ValueHighExt = iHigh
-                lValue.ValueHighExtNC = iHigh
                 lValue.ValueHighText = CStr(lValues(iHigh))
                 lValue.HighFlag = SELTLowHighFlag.FLAG_NOT_INITIAL
             End If
@@ -309,6 +331,30 @@ Namespace com.sap.bi.et.selector.api
                 End If
             Next
             Return lSelections
+        End Function
+
+        ''' <summary>
+        ''' The values and the ranges as far as ValueMultiplicity and RangeMultiplicity allow:
+        ''' SelZero none, SelZeroToOne the first, SelZeroToN all.
+        ''' </summary>
+        Friend Function Allowed(ByVal iSelections As ISelFullSelectedValues) As ISelFullSelectedValues
+            Dim lSelections As New SelSelectedValues(SelectionObject.TechName)
+            Dim lValues As Integer
+            Dim lRanges As Integer
+            For Each lValue As ISelFullSelectedValue In iSelections
+                If lValue.ValueOperator = "BT" Then
+                    lRanges += 1
+                    If Takes(SelectionObject.RangeMultiplicity, lRanges) Then lSelections.Add(lValue)
+                Else
+                    lValues += 1
+                    If Takes(SelectionObject.ValueMultiplicity, lValues) Then lSelections.Add(lValue)
+                End If
+            Next
+            Return lSelections
+        End Function
+
+        Private Shared Function Takes(ByVal iMultiplicity As SELTMultiplicity, ByVal iCount As Integer) As Boolean
+            Return iMultiplicity = SELTMultiplicity.SelZeroToN OrElse (iMultiplicity = SELTMultiplicity.SelZeroToOne AndAlso iCount = 1)
         End Function
 
         Private Function KeyOf(ByVal iEntry As String) As String

@@ -26,9 +26,10 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
     End Class
 
     ''' <summary>
-    ''' Shows its selections. Opening the list asks for the context (ContextNeeded), reports the
-    ''' selection it holds, then lists the values; a picked value, or typed entries where it is
-    ''' editable, become the selection and raise SelectionChanged.
+    ''' Shows its selections. Entering the box, or opening the list when entering did not just do
+    ''' so, asks for the context (ContextNeeded), reports the selection it holds, then lists the
+    ''' values; a picked value, or typed entries where it is editable and as far as the
+    ''' multiplicities allow, become the selection and raise SelectionChanged.
     ''' </summary>
     Public Class SelUICtrlDDBox
         Inherits UserControl
@@ -41,6 +42,7 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
         Private pContext As SelContext
         Private pSelections As ISelFullSelectedValues
         Private pShownText As String = ""
+        Private pReported As Boolean
         Public IsEditable As Boolean
 
         Public Sub New()
@@ -84,7 +86,7 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
             RaiseEvent SelectionChanged(Me)
         End Sub
 
-        Private Sub pComboBox_DropDown(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pComboBox.DropDown
+        Private Sub Report()
             RaiseEvent ContextNeeded(Me)
             RaiseEvent SelectionChanged(Me)
             pComboBox.Items.Clear()
@@ -92,6 +94,20 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
                 pComboBox.Items.Add(New ValueItem(CStr(lValue.Key), CStr(lValue.Value), pContext))
             Next
             pComboBox.Text = pShownText
+        End Sub
+
+        ''' <summary>
+        ''' Mono focuses the box before a click opens the list, and opens it only with items,
+        ''' sized to them: entering fills the list first.
+        ''' </summary>
+        Private Sub pComboBox_Enter(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pComboBox.Enter
+            Report()
+            pReported = True
+        End Sub
+
+        Private Sub pComboBox_DropDown(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pComboBox.DropDown
+            If Not pReported Then Report()
+            pReported = False
         End Sub
 
         Private Sub pComboBox_SelectionChangeCommitted(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pComboBox.SelectionChangeCommitted
@@ -108,7 +124,7 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
         Private Sub pComboBox_Validated(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pComboBox.Validated
             If pComboBox.Text = pShownText OrElse pContext Is Nothing Then Exit Sub
             If IsEditable Then
-                ChangeSelections(pContext.ParseEntries(pComboBox.Text))
+                ChangeSelections(pContext.Allowed(pContext.ParseEntries(pComboBox.Text)))
             Else
                 ShowSelections()
             End If

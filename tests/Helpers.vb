@@ -141,10 +141,11 @@ Friend Module Helpers
     End Sub
 
     ''' <summary>
-    ''' Types entries into a dropdown and leaves it.
+    ''' Enters a dropdown, types entries into it and leaves it.
     ''' </summary>
     Friend Sub Type(ByVal iDropDown As Control, ByVal iText As String)
         Dim lComboBox As ComboBox = CType(iDropDown.Controls(0), ComboBox)
+        Raise(lComboBox, "OnEnter")
         lComboBox.Text = iText
         Raise(lComboBox, "OnValidated")
     End Sub

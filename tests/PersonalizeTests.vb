@@ -37,6 +37,24 @@ Public Class PersonalizeTests
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Moves the variable to the personalized side, double-clicks its selection cell, types into
+    ''' the box that opens over the cell and presses Enter; returns the item.
+    ''' </summary>
+    Private Function EditCell(ByVal iDialog As BExVarPersonalize, ByVal iName As String, ByVal iText As String) As ListViewItem
+        Item(iDialog.ltvAvailableVariables, iName)
+        iDialog.cmdMoveRight.PerformClick()
+        Dim lItem As ListViewItem = Item(iDialog.ltvPersonalizedVariables, iName)
+        Dim lCell As New Drawing.Point(iDialog.ltvPersonalizedVariables.Columns(0).Width + 5, lItem.Bounds.Top + 2)
+        Raise(iDialog.ltvPersonalizedVariables, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 2, lCell.X, lCell.Y, 0))
+        Raise(iDialog.ltvPersonalizedVariables, "OnDoubleClick")
+        Assert.True(iDialog.txtValue.Visible)
+        Assert.True(iDialog.txtValue.Bounds.Contains(iDialog.PointToClient(iDialog.ltvPersonalizedVariables.PointToScreen(lCell))))
+        iDialog.txtValue.Text = iText
+        Raise(iDialog.txtValue, "OnKeyPress", New KeyPressEventArgs(Chr(Keys.Enter)))
+        Return lItem
+    End Function
+
     <Fact>
     Public Sub PersonalizingAVariableHidesItAndKeepsItsValues()
         Dim lShown As Boolean = True
@@ -50,16 +68,26 @@ Public Class PersonalizeTests
         Assert.Equal("I EQ 1000", Values(lVariables, "ZSALESORG"))
     End Sub
 
+    ''' <summary>
+    ''' Neither a move, the check box nor a cell edited in place reaches the screen.
+    ''' </summary>
     <Fact>
     Public Sub CancelChangesNothing()
+        Dim lShown As String = Nothing
         Dim lVariables As BExVariables = Personalize(Sub(iDialog)
                                                          Item(iDialog.ltvAvailableVariables, "ZSALESORG")
                                                          iDialog.cmdMoveRight.PerformClick()
+                                                         EditCell(iDialog, "ZKEYDATE", "19990101")
                                                          iDialog.chkShowInVarScreen.Checked = True
                                                          iDialog.cmdCancel.PerformClick()
-                                                     End Sub)
+                                                     End Sub, Sub(iScreen)
+                                                                  iScreen.cmdCheck.PerformClick()
+                                                                  lShown = Shown(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZKEYDATE"))
+                                                              End Sub)
         Assert.Equal(BExVariable.VariablePersonalization.NotPersonalized, Variable(lVariables, "ZSALESORG").Personalized)
         Assert.False(lVariables.Application.Properties.ShowPersVariables)
+        Assert.Equal("20261215", lShown)
+        Assert.Equal("I EQ 20261215", Values(lVariables, "ZKEYDATE"))
     End Sub
 
     <Fact>
@@ -164,7 +192,8 @@ Public Class PersonalizeTests
     ''' <summary>
     ''' Double-clicking the selection cell of a personalized date or interval variable opens the
     ''' box over that cell; Enter puts its text into the cell and OK saves it as the value, also
-    ''' for an interval variable that had none.
+    ''' for an interval variable that had none, and as the value the screen submits when it
+    ''' shows personalized variables.
     ''' </summary>
     <Fact>
     Public Sub DateAndIntervalCellsEditedInPlaceAreSavedOnOk()
@@ -181,25 +210,45 @@ Public Class PersonalizeTests
         lVariables.Add(lInterval)
         Dim lCells As New List(Of String)
         Personalize(Sub(iDialog)
-                        For Each lName As String In New String() {"ZKEYDATE", "ZPERIOD"}
-                            Item(iDialog.ltvAvailableVariables, lName)
-                            iDialog.cmdMoveRight.PerformClick()
-                            Dim lItem As ListViewItem = Item(iDialog.ltvPersonalizedVariables, lName)
-                            Dim lCell As New Drawing.Point(iDialog.ltvPersonalizedVariables.Columns(0).Width + 5, lItem.Bounds.Top + 2)
-                            Raise(iDialog.ltvPersonalizedVariables, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 2, lCell.X, lCell.Y, 0))
-                            Raise(iDialog.ltvPersonalizedVariables, "OnDoubleClick")
-                            Assert.True(iDialog.txtValue.Visible)
-                            Assert.True(iDialog.txtValue.Bounds.Contains(iDialog.PointToClient(iDialog.ltvPersonalizedVariables.PointToScreen(lCell))))
-                            iDialog.txtValue.Text = If(lName = "ZKEYDATE", "20270101", "202701 - 202703")
-                            Raise(iDialog.txtValue, "OnKeyPress", New KeyPressEventArgs(Chr(Keys.Enter)))
-                            lCells.Add(lItem.SubItems(1).Text)
-                        Next
+                        lCells.Add(EditCell(iDialog, "ZKEYDATE", "20270101").SubItems(1).Text)
+                        lCells.Add(EditCell(iDialog, "ZPERIOD", "202701 - 202703").SubItems(1).Text)
+                        iDialog.chkShowInVarScreen.Checked = True
                         iDialog.cmdOk.PerformClick()
-                    End Sub, Nothing, lVariables)
+                    End Sub, Sub(iScreen) iScreen.cmdCheck.PerformClick(), lVariables)
         Assert.Equal(New String() {"20270101", "202701 - 202703"}, lCells)
         Assert.Equal("I EQ 20270101", Values(lVariables, "ZKEYDATE"))
         Assert.Equal("I EQ 202701 - 202703", Values(lVariables, "ZPERIOD"))
         Assert.Equal(BExVariable.VariablePersonalization.Personalized, Variable(lVariables, "ZPERIOD").Personalized)
+    End Sub
+
+    ''' <summary>
+    ''' With a value in every variable, personalizing them all keeps every value, texts and
+    ''' formulas, dates and hierarchies included, and the screen answers OK by itself.
+    ''' </summary>
+    <Fact>
+    Public Sub PersonalizingEveryVariableKeepsEveryValueAndAnswersOk()
+        Dim lVariables As BExVariables = example.Program.CreateContainer()
+        Dim lResult As DialogResult = ShowScreen(lVariables, Sub(iScreen)
+                                                                 Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZCUSTOMER"), "C100")
+                                                                 Pick(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZCCHIER"), "CC_STANDARD")
+                                                                 Answer(Of BExVarPersonalize)(Sub(iDialog)
+                                                                                                  Do While iDialog.ltvAvailableVariables.Items.Count > 0
+                                                                                                      iDialog.ltvAvailableVariables.Items(0).Selected = True
+                                                                                                      iDialog.cmdMoveRight.PerformClick()
+                                                                                                  Loop
+                                                                                                  iDialog.cmdOk.PerformClick()
+                                                                                              End Sub)
+                                                                 iScreen.cmdPersonalize.PerformClick()
+                                                             End Sub)
+        Assert.Equal(DialogResult.OK, lResult)
+        Assert.True(lVariables.Submitted)
+        Dim lValues As New List(Of String)
+        For Each lVariable As BExVariable In lVariables
+            Assert.Equal(BExVariable.VariablePersonalization.Personalized, lVariable.Personalized)
+            lValues.Add(lVariable.Name & " " & Values(lVariables, lVariable.Name))
+        Next
+        Assert.Equal(New String() {"ZRATE 1.5", "ZCUSTOMER I EQ C100", "ZDIVISION I EQ D1", "ZMATERIAL I BT M01 M03", "ZPLANT I EQ P100", _
+                                   "ZSALESORG I EQ 1000", "ZCCHIER I EQ CC_STANDARD", "ZCCNODE I EQ CC_SALES", "ZKEYDATE I EQ 20261215", "ZREPORT Plan"}, lValues)
     End Sub
 
     <Fact>

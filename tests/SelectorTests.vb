@@ -32,14 +32,49 @@ Public Class SelectorTests
         Assert.Equal("I EQ 2000", Values(lVariables, "ZSALESORG"))
     End Sub
 
+    ''' <summary>
+    ''' Typed values and ranges reach the variable as far as it takes them: Single the first
+    ''' value, Range the first range, MultiInclude values only, Multiple all.
+    ''' </summary>
     <Fact>
-    Public Sub TypedValuesAndRangesReachTheVariable()
+    Public Sub TypedValuesAndRangesReachTheVariableAsFarAsItTakesThem()
+        Dim lShown As String = Nothing
         Dim lVariables As BExVariables = OkAfter(Sub(iScreen)
                                                      Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZCUSTOMER"), "C100;C100 - C200")
                                                      Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZCCNODE"), "Administration")
+                                                     Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "3000;1000")
+                                                     lShown = Shown(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"))
+                                                     Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZMATERIAL"), "M02;M01 - M02;M01 - M03")
+                                                     Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZPLANT"), "P100 - P200;P200;P100")
                                                  End Sub)
         Assert.Equal("I EQ C100|I BT C100 C200", Values(lVariables, "ZCUSTOMER"))
         Assert.Equal("I EQ CC_ADMIN", Values(lVariables, "ZCCNODE"))
+        Assert.Equal("I EQ 3000", Values(lVariables, "ZSALESORG"))
+        Assert.Equal("Spain", lShown)
+        Assert.Equal("I BT M01 M02", Values(lVariables, "ZMATERIAL"))
+        Assert.Equal("I EQ P200|I EQ P100", Values(lVariables, "ZPLANT"))
+    End Sub
+
+    ''' <summary>
+    ''' Entering the box reports the selection it holds, so a typed change to a chosen variant
+    ''' enables Save variant, which keeps it.
+    ''' </summary>
+    <Fact>
+    Public Sub ATypedChangeToAVariantEnablesSaveVariant()
+        Dim lEnabled As Boolean
+        Dim lShown As String = Nothing
+        OkAfter(Sub(iScreen)
+                    Choose(iScreen.cmbVariantList, "Quarter 1")
+                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "3000")
+                    lEnabled = iScreen.cmdSaveVariant.Enabled
+                    iScreen.cmdSaveVariant.PerformClick()
+                    Choose(iScreen.cmbVariantList, "")
+                    Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "1000")
+                    Choose(iScreen.cmbVariantList, "Quarter 1")
+                    lShown = Shown(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"))
+                End Sub)
+        Assert.True(lEnabled)
+        Assert.Equal("Spain", lShown)
     End Sub
 
     ''' <summary>
