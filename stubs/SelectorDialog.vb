@@ -26,10 +26,10 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
     End Class
 
     ''' <summary>
-    ''' Shows its selections. Entering the box, or opening the list when entering did not just do
-    ''' so, asks for the context (ContextNeeded), reports the selection it holds, then lists the
-    ''' values; a picked value, or typed entries where it is editable and as far as the
-    ''' multiplicities allow, become the selection and raise SelectionChanged.
+    ''' Shows its selections. Entering the box reports the selection it holds and lists the values
+    ''' of the context it holds; opening the list first asks for the context (ContextNeeded). A
+    ''' picked value, or typed entries where it is editable and as far as the multiplicities
+    ''' allow, become the selection and raise SelectionChanged.
     ''' </summary>
     Public Class SelUICtrlDDBox
         Inherits UserControl
@@ -42,7 +42,6 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
         Private pContext As SelContext
         Private pSelections As ISelFullSelectedValues
         Private pShownText As String = ""
-        Private pReported As Boolean
         Public IsEditable As Boolean
 
         Public Sub New()
@@ -86,8 +85,8 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
             RaiseEvent SelectionChanged(Me)
         End Sub
 
-        Private Sub Report()
-            RaiseEvent ContextNeeded(Me)
+        Private Sub Report(ByVal iContextNeeded As Boolean)
+            If iContextNeeded Then RaiseEvent ContextNeeded(Me)
             RaiseEvent SelectionChanged(Me)
             pComboBox.Items.Clear()
             For Each lValue As DictionaryEntry In pContext.GetValues()
@@ -98,16 +97,15 @@ Namespace com.sap.bi.et.selector.BExSelectorDialog
 
         ''' <summary>
         ''' Mono focuses the box before a click opens the list, and opens it only with items,
-        ''' sized to them: entering fills the list first.
+        ''' sized to them: entering fills the list first, from the context held, without asking
+        ''' for one, as the screen then writes its values into the variables.
         ''' </summary>
         Private Sub pComboBox_Enter(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pComboBox.Enter
-            Report()
-            pReported = True
+            Report(False)
         End Sub
 
         Private Sub pComboBox_DropDown(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pComboBox.DropDown
-            If Not pReported Then Report()
-            pReported = False
+            Report(True)
         End Sub
 
         Private Sub pComboBox_SelectionChangeCommitted(ByVal iSender As Object, ByVal iEventArgs As EventArgs) Handles pComboBox.SelectionChangeCommitted

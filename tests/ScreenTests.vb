@@ -51,10 +51,13 @@ Public Class ScreenTests
         Dim lVariables As BExVariables = example.Program.CreateContainer()
         Assert.Equal(DialogResult.Cancel, ShowScreen(lVariables, Sub(iScreen)
                                                                      Row(Of TextBox)(iScreen.pnlAreaMiddle, "ZREPORT").Text = "Actual"
+                                                                     Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "2000")
+                                                                     Raise(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZPLANT").Controls(0), "OnEnter")
                                                                      iScreen.cmdCancel.PerformClick()
                                                                  End Sub))
         Assert.False(lVariables.Submitted)
         Assert.Equal("I EQ Plan", Values(lVariables, "ZREPORT"))
+        Assert.Equal("I EQ 1000", Values(lVariables, "ZSALESORG"))
     End Sub
 
     ''' <summary>
