@@ -207,9 +207,11 @@ Public NotInheritable Class BExVarPersonalize
                 ' calls below chain on this new container.
                 pVariables = pVariables.PersonalizeVariable(lVarNames)
             Catch lBExConnectionLostException As BExApplication.BExConnectionLostException
-                ' On connection loss, the exception is kept in Tag for the caller to inspect.
+                ' On connection loss, the exception is kept in Tag for the caller to inspect, and
+                ' the dialog ends with Abort before any delete is sent.
                 Me.DialogResult = DialogResult.Abort
                 Me.Tag = lBExConnectionLostException
+                Exit Sub
             End Try
         End If
 

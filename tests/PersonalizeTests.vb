@@ -69,6 +69,29 @@ Public Class PersonalizeTests
     End Sub
 
     ''' <summary>
+    ''' With the connection lost on OK, the dialog answers Abort with the exception in Tag and
+    ''' sends no delete.
+    ''' </summary>
+    <Fact>
+    Public Sub ALostConnectionOnOkAnswersAbortWithTheExceptionInTag()
+        Dim lResult As DialogResult
+        Dim lTag As Object = Nothing
+        Dim lVariables As BExVariables = example.Program.CreateContainer()
+        Personalize(Sub(iDialog)
+                        Item(iDialog.ltvAvailableVariables, "ZSALESORG")
+                        iDialog.cmdMoveRight.PerformClick()
+                        Item(iDialog.ltvPersonalizedVariables, "ZDIVISION")
+                        iDialog.cmdMoveLeft.PerformClick()
+                        lVariables.Disconnect()
+                        iDialog.cmdOk.PerformClick()
+                        lResult = iDialog.DialogResult
+                        lTag = iDialog.Tag
+                    End Sub, Nothing, lVariables)
+        Assert.Equal(DialogResult.Abort, lResult)
+        Assert.IsType(Of BExApplication.BExConnectionLostException)(lTag)
+    End Sub
+
+    ''' <summary>
     ''' Neither a move, the check box nor a cell edited in place reaches the screen.
     ''' </summary>
     <Fact>
