@@ -7,6 +7,8 @@ Partial Class BExVarScreen
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            RemoveHandler System.AppDomain.CurrentDomain.UnhandledException, AddressOf AppDomainUnhandledException
+            RemoveHandler System.Windows.Forms.Application.ThreadException, AddressOf OnGuiUnhandledException
         End If
         MyBase.Dispose(disposing)
     End Sub

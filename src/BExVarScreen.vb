@@ -416,7 +416,8 @@ Partial Public NotInheritable Class BExVarScreen
         pVariables = iVariableContainer
 
         ' These handlers are process-wide. While they are registered, any unhandled exception
-        ' in the application is routed to this form, which sets Abort and rethrows.
+        ' in the application is routed to this form, which sets Abort and rethrows. Dispose
+        ' removes them.
         AddHandler System.AppDomain.CurrentDomain.UnhandledException, AddressOf AppDomainUnhandledException
         AddHandler System.Windows.Forms.Application.ThreadException, AddressOf OnGuiUnhandledException
 

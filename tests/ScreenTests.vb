@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports com.sap.bi.et.analyzer.api.variables
 Imports com.sap.bi.et.analyzer.variablescreen
 Imports com.sap.bi.et.selector.BExSelectorDialog
@@ -59,6 +60,31 @@ Public Class ScreenTests
         Assert.Equal("I EQ Plan", Values(lVariables, "ZREPORT"))
         Assert.Equal("I EQ 1000", Values(lVariables, "ZSALESORG"))
     End Sub
+
+    ''' <summary>
+    ''' The screen takes the process's unhandled exceptions until the host disposes it.
+    ''' </summary>
+    <Fact>
+    Public Sub ADisposedScreenTakesNoMoreUnhandledExceptions()
+        Dim lScreen As New BExVarScreen(example.Program.CreateContainer())
+        Answer(Of BExVarScreen)(Sub(iScreen) iScreen.cmdCancel.PerformClick())
+        Show(lScreen)
+        Assert.Equal(2, ExceptionHandlers().Where(Function(iHandler) iHandler.Target Is lScreen).Count())
+        lScreen.Dispose()
+        Assert.DoesNotContain(ExceptionHandlers(), Function(iHandler) iHandler.Target Is lScreen)
+    End Sub
+
+    ''' <summary>
+    ''' The handlers of Mono's Application.ThreadException and AppDomain.UnhandledException.
+    ''' </summary>
+    Private Function ExceptionHandlers() As List(Of [Delegate])
+        Dim lHandlers As New List(Of [Delegate])
+        For Each lEvent As [Delegate] In New [Delegate]() {CType(GetType(Application).GetField("ThreadException", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), [Delegate]), _
+                                                           CType(GetType(AppDomain).GetField("UnhandledException", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), [Delegate])}
+            If lEvent IsNot Nothing Then lHandlers.AddRange(lEvent.GetInvocationList())
+        Next
+        Return lHandlers
+    End Function
 
     ''' <summary>
     ''' The help button is hidden; its click asks for the documentation address, and failing to
