@@ -50,7 +50,7 @@ Public Class BExServerError
 
 #Region " private methods "
     ''' <summary>
-    ''' Critical_Error and Success share image 2, and Information and Info share image 1. The Type
+    ''' Critical_Error and Error share image 0, and Information and Info share image 1. The Type
     ''' column text is empty, so only the icon shows the type.
     ''' </summary>
     Private Sub AddMessageToList()
@@ -58,7 +58,7 @@ Public Class BExServerError
             Dim lImgIndex As Integer
             Select Case lMessage.MsgTy
                 Case com.sap.bi.et.analyzer.api.BExMessage.MessageType.Critical_Error
-                    lImgIndex = 2
+                    lImgIndex = 0
                 Case com.sap.bi.et.analyzer.api.BExMessage.MessageType.Error
                     lImgIndex = 0
                 Case com.sap.bi.et.analyzer.api.BExMessage.MessageType.Information

@@ -223,8 +223,8 @@ Partial Public NotInheritable Class BExVarScreen
 
             ' A hide-and-show is forced when the number of hidden personalized variables
             ' changed or when the form is not centred on the primary screen.
-            If lCntPpersVar <> pPersVarCount Or (Me.Top <> ((Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2)) _
-              Or (Me.Left <> ((Screen.PrimaryScreen.Bounds.Width - Me.Width) / 2)) Then
+            If lCntPpersVar <> pPersVarCount Or (Me.Top <> CInt((Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2)) _
+              Or (Me.Left <> CInt((Screen.PrimaryScreen.Bounds.Width - Me.Width) / 2)) Then
 
                 lRearrangement = True
                 pPersVarCount = lCntPpersVar
@@ -651,7 +651,11 @@ Partial Public NotInheritable Class BExVarScreen
     End Sub
 
     Private Sub InitSizes()
-        ' Clearing also removes the designer's grpVariables from the panel.
+        ' Clearing also removes the designer's grpVariables from the panel; the controls of the
+        ' last build are disposed.
+        For Each lControl As Control In New ArrayList(pnlAreaMiddle.Controls)
+            If lControl IsNot grpVariables Then lControl.Dispose()
+        Next
         pnlAreaMiddle.Controls.Clear()
         pLocX = cInitialLocationX
         pLocY = cInitialLocationY
@@ -807,6 +811,7 @@ Partial Public NotInheritable Class BExVarScreen
         eHeight = CInt(lSizeF.Height)
         lGraphic.Dispose()
         lBitmap.Dispose()
+        lFont.Dispose()
 
     End Sub
 
@@ -977,8 +982,8 @@ Partial Public NotInheritable Class BExVarScreen
                         End If
                     End If
 
-                    ' Values are appended, not replaced, so the baseline grows with each event
-                    ' from the same selector.
+                    ' The baseline is replaced by this event's values.
+                    lSelectionPrev = New SelSelectedValues("dummy")
                     For Each lVal As ISelFullSelectedValue In LSelection1
                         lSelectionPrev.Add(lVal)
                     Next
