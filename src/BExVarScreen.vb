@@ -43,8 +43,8 @@ Partial Public NotInheritable Class BExVarScreen
     ''' Baseline for change detection in SelSelectionChanged. An empty selection means no
     ''' baseline yet.
     ''' </summary>
-    Private lSelectionPrev As ISelFullSelectedValues = New SelSelectedValues("dummy")
-    Private lSenderTechNamePrev As String = ""
+    Private pSelectionPrev As ISelFullSelectedValues = New SelSelectedValues("dummy")
+    Private pSenderTechNamePrev As String = ""
 
     Private Const cIncrementValue As Integer = 30 'height of the textbox and dropdown
     Private Const cMaximumSize As Integer = 600 'maximum size of the screen
@@ -108,11 +108,11 @@ Partial Public NotInheritable Class BExVarScreen
     Private Sub BuildScreenControls(Optional ByVal iClearAndBuild As Boolean = False)
         Dim lIdx As Integer
         Dim lIdx2 As Integer
-        Dim lCntPpersVar As Integer = 0
+        Dim lCntPersVar As Integer = 0
         Dim lGrpVarTop As Integer = 0
         Dim lSortedList As System.Collections.SortedList
         Dim lVariable As BExVariable
-        Dim lcontinue As Boolean = True
+        Dim lAllPersonalized As Boolean = True
         Dim lRearrangement As Boolean = False
         pSelChanged = False
         Me.Cursor = Cursors.WaitCursor
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class BExVarScreen
                 lVariable = CType(lSortedList.GetByIndex(lIdx), BExVariable)
                 If lVariable.Personalized = BExVariable.VariablePersonalization.NotPersonalized Or _
                    pVariables.Application.Properties.ShowPersVariables Then
-                    lcontinue = False
+                    lAllPersonalized = False
 
                     ' A new group box starts whenever the Handle differs from the previous
                     ' rendered variable. Groups are therefore runs of adjacent variables in
@@ -210,7 +210,7 @@ Partial Public NotInheritable Class BExVarScreen
                         End If
                     End If
                 Else
-                    lCntPpersVar += 1
+                    lCntPersVar += 1
                 End If
             Next
 
@@ -223,17 +223,17 @@ Partial Public NotInheritable Class BExVarScreen
 
             ' A hide-and-show is forced when the number of hidden personalized variables
             ' changed or when the form is not centred on the primary screen.
-            If lCntPpersVar <> pPersVarCount Or (Me.Top <> CInt((Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2)) _
+            If lCntPersVar <> pPersVarCount Or (Me.Top <> CInt((Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2)) _
               Or (Me.Left <> CInt((Screen.PrimaryScreen.Bounds.Width - Me.Width) / 2)) Then
 
                 lRearrangement = True
-                pPersVarCount = lCntPpersVar
+                pPersVarCount = lCntPersVar
             End If
 
-            ' lcontinue is still True only when no variable was rendered, that is all are
+            ' lAllPersonalized is still True only when no variable was rendered, that is all are
             ' personalized and hidden. Then the values are submitted and the dialog answers OK
             ' without being shown.
-            If lcontinue = True Then   ' if all variables are personalized return OK
+            If lAllPersonalized = True Then   ' if all variables are personalized return OK
                 pVariables.SubmitVariables(True, True)
                 Me.DialogResult = DialogResult.OK
                 Exit Sub
@@ -331,8 +331,8 @@ Partial Public NotInheritable Class BExVarScreen
         If cmbVariantList.SelectedItem Is Nothing Then Exit Sub
         ' The change baseline is cleared before the variant is applied, so selection events
         ' raised during the rebuild start from an empty comparison.
-        lSelectionPrev = New SelSelectedValues("dummy")
-        lSenderTechNamePrev = ""
+        pSelectionPrev = New SelSelectedValues("dummy")
+        pSenderTechNamePrev = ""
         pSelChanged = False
 
         SetValuesFromVariant()
@@ -449,14 +449,14 @@ Partial Public NotInheritable Class BExVarScreen
             End If
             Dim lDTFInfo As New Globalization.DateTimeFormatInfo
             lDTFInfo.ShortDatePattern = "yyyyMMdd"
-            Dim lTODay As DateTime
+            Dim lHierDate As DateTime
             ' HierDate is parsed as yyyyMMdd, because the "d" format uses the ShortDatePattern
-            ' set above. With no date, lTODay keeps its default value.
+            ' set above. With no date, lHierDate keeps its default value.
             If Not lBExHierarchy.HierDate Is Nothing AndAlso lBExHierarchy.HierDate <> "" Then
-                lTODay = DateTime.ParseExact(lBExHierarchy.HierDate, "d", lDTFInfo)
+                lHierDate = DateTime.ParseExact(lBExHierarchy.HierDate, "d", lDTFInfo)
             End If
             lContext = SELContextFactory.GetDefaultContext(lSelector.SelectorContext.SelectionObject, _
-                                                                       lVHParameters, lBExHierarchy.Name, lBExHierarchy.Version, lTODay, "", lBExHierarchy.HierSID.ToString)
+                                                                       lVHParameters, lBExHierarchy.Name, lBExHierarchy.Version, lHierDate, "", lBExHierarchy.HierSID.ToString)
 
             ' Hierarchy-node variables get a flat selector fed from hierarchy metadata, the
             ' same as in SetSelectorContext.
@@ -945,34 +945,34 @@ Partial Public NotInheritable Class BExVarScreen
 
         ' The tech name is read outside the Try, so a sender that is not a selector with an
         ' attribute selection object raises its exception to the caller.
-        Dim otechname As String = CType(CType(iSender, ISelSelector).SelectorContext.SelectionObject, ISelAttribute).TechName
+        Dim lTechName As String = CType(CType(iSender, ISelSelector).SelectorContext.SelectionObject, ISelAttribute).TechName
         Try
 
             ' Changes are tracked only while a variant is loaded and until the first change is
             ' found.
             If SelectedVariant <> "" AndAlso pSelChanged = False Then
                 Dim lSelector As ISelSelector = CType(iSender, ISelSelector)
-                Dim LSelection1 As ISelFullSelectedValues
+                Dim lSelections As ISelFullSelectedValues
 
-                If Not lSelectionPrev Is Nothing Then
+                If Not pSelectionPrev Is Nothing Then
 
                     ' The baseline belongs to one selector. When a different selector fires,
                     ' the baseline starts empty again.
-                    If lSenderTechNamePrev <> otechname Then
-                        lSelectionPrev = Nothing
-                        lSelectionPrev = New SelSelectedValues("dummy")
+                    If pSenderTechNamePrev <> lTechName Then
+                        pSelectionPrev = Nothing
+                        pSelectionPrev = New SelSelectedValues("dummy")
                     End If
 
                 End If
 
                 If lSelector.Selections IsNot Nothing Then
-                    LSelection1 = lSelector.Selections
+                    lSelections = lSelector.Selections
 
                     ' The first event from a selector only records the baseline; comparison
                     ' starts with the next event from the same selector.
-                    If lSelectionPrev.Count > 0 Then
-                        If lSenderTechNamePrev = otechname Then
-                            If Not IsSelectionSame(LSelection1, lSelectionPrev) Then
+                    If pSelectionPrev.Count > 0 Then
+                        If pSenderTechNamePrev = lTechName Then
+                            If Not IsSelectionSame(lSelections, pSelectionPrev) Then
                                 pSelChanged = True
                                 cmdSaveVariant.Enabled = True
                             Else
@@ -983,12 +983,12 @@ Partial Public NotInheritable Class BExVarScreen
                     End If
 
                     ' The baseline is replaced by this event's values.
-                    lSelectionPrev = New SelSelectedValues("dummy")
-                    For Each lVal As ISelFullSelectedValue In LSelection1
-                        lSelectionPrev.Add(lVal)
+                    pSelectionPrev = New SelSelectedValues("dummy")
+                    For Each lVal As ISelFullSelectedValue In lSelections
+                        pSelectionPrev.Add(lVal)
                     Next
 
-                    lSenderTechNamePrev = otechname
+                    pSenderTechNamePrev = lTechName
                 End If
             End If
 
@@ -998,12 +998,12 @@ Partial Public NotInheritable Class BExVarScreen
             Trace.WriteLine("I got an exception ---- " & Ex.StackTrace)
         End Try
 
-        Dim i As System.Windows.Forms.Control
+        Dim lControl As System.Windows.Forms.Control
         ' Every dropdown is marked as not having loaded metadata, so each one reads it again
         ' on its next use after any selection change.
-        For Each i In pnlAreaMiddle.Controls
-            If TypeOf (i) Is selector.BExSelectorDialog.SelUICtrlDDBox Then
-                Dim lSelector As selector.BExSelectorDialog.SelUICtrlDDBox = CType(i, selector.BExSelectorDialog.SelUICtrlDDBox)
+        For Each lControl In pnlAreaMiddle.Controls
+            If TypeOf (lControl) Is selector.BExSelectorDialog.SelUICtrlDDBox Then
+                Dim lSelector As selector.BExSelectorDialog.SelUICtrlDDBox = CType(lControl, selector.BExSelectorDialog.SelUICtrlDDBox)
                 If lSelector.SelectorContext IsNot Nothing AndAlso lSelector.SelectorContext.SelectionObject IsNot Nothing Then
                     CType(lSelector.SelectorContext.SelectionObject, ISelAttribute).MetaDataLoaded = False
                 End If
@@ -1215,18 +1215,18 @@ Partial Public NotInheritable Class BExVarScreen
         Dim lVariable As com.sap.bi.et.analyzer.api.variables.BExVariable
         Dim lcontrolToBeAttached As Control
         Dim ltxtVariable As TextBox
-        Dim pSel As selector.BExSelectorDialog.SelUICtrlDDBox
+        Dim lSelector As selector.BExSelectorDialog.SelUICtrlDDBox
         Dim lSelection As ISelFullSelectedValue
         Dim lSelections As ISelFullSelectedValues
         Dim lVariableValue As BExValues.VariableValue
         Dim lPresKey As String
 
-        Dim lIENUM1 As System.Collections.IEnumerator
+        Dim lIENUM As System.Collections.IEnumerator
 
         For Each lcontrolToBeAttached In pnlAreaMiddle.Controls
             If TypeOf (lcontrolToBeAttached) Is selector.BExSelectorDialog.SelUICtrlDDBox Then
-                pSel = CType(lcontrolToBeAttached, selector.BExSelectorDialog.SelUICtrlDDBox)
-                lVariable = CType(pSel.Tag, com.sap.bi.et.analyzer.api.variables.BExVariable)
+                lSelector = CType(lcontrolToBeAttached, selector.BExSelectorDialog.SelUICtrlDDBox)
+                lVariable = CType(lSelector.Tag, com.sap.bi.et.analyzer.api.variables.BExVariable)
 
                 ' Values are rebuilt from the control on each call, so the container mirrors
                 ' the screen and never merges with older values.
@@ -1238,13 +1238,13 @@ Partial Public NotInheritable Class BExVarScreen
                 If SessionValues.ContainsKey(lPresKey) Then
                     SessionValues.Remove(lPresKey)
                 End If
-                SessionValues.Add(lPresKey, pSel.SelectorContext.DisplayFormat)
-                If pSel.Selections IsNot Nothing AndAlso pSel.Selections.Count > 0 Then
+                SessionValues.Add(lPresKey, lSelector.SelectorContext.DisplayFormat)
+                If lSelector.Selections IsNot Nothing AndAlso lSelector.Selections.Count > 0 Then
 
-                    lSelections = pSel.Selections
-                    lIENUM1 = lSelections.GetEnumerator
-                    While lIENUM1.MoveNext()
-                        lSelection = CType(lIENUM1.Current, ISelFullSelectedValue)
+                    lSelections = lSelector.Selections
+                    lIENUM = lSelections.GetEnumerator
+                    While lIENUM.MoveNext()
+                        lSelection = CType(lIENUM.Current, ISelFullSelectedValue)
                         lVariableValue = New BExValues.VariableValue
                         lVariableValue.HighInt = lSelection.ValueHighIntNC
 
@@ -1367,7 +1367,7 @@ Partial Public NotInheritable Class BExVarScreen
         Dim lvariable As com.sap.bi.et.analyzer.api.variables.BExVariable
         Dim lcontrolToBeAttached As Control
         Dim ltxtVariable As TextBox
-        Dim pSel As selector.BExSelectorDialog.SelUICtrlDDBox
+        Dim lSelector As selector.BExSelectorDialog.SelUICtrlDDBox
         Dim lSelection As ISelFullSelectedValue
         Dim lSelections As ISelFullSelectedValues
         Dim lDlgBExVarPers As BExVarPersonalize
@@ -1392,9 +1392,9 @@ Partial Public NotInheritable Class BExVarScreen
                 While lIENUM.MoveNext()
                     lcontrolToBeAttached = CType(lIENUM.Current, System.Windows.Forms.Control)
                     If TypeOf (lcontrolToBeAttached) Is selector.BExSelectorDialog.SelUICtrlDDBox Then
-                        pSel = CType(lcontrolToBeAttached, selector.BExSelectorDialog.SelUICtrlDDBox)
-                        lvariable = CType(pSel.Tag, com.sap.bi.et.analyzer.api.variables.BExVariable)
-                        lSelections = pSel.Selections()
+                        lSelector = CType(lcontrolToBeAttached, selector.BExSelectorDialog.SelUICtrlDDBox)
+                        lvariable = CType(lSelector.Tag, com.sap.bi.et.analyzer.api.variables.BExVariable)
+                        lSelections = lSelector.Selections()
                         lVariableSelections = New BExVarPersonalize.VariableSelections
                         lVariableSelections.Variable = lvariable
                         lVariableSelections.Selections = lSelections
@@ -1520,27 +1520,27 @@ Partial Public NotInheritable Class BExVarScreen
 
     Private Sub BExTechTextDisplay1_DisplayModeChanged(ByVal iMode As _
              BExTechTextDisplay.DisplayMode) Handles BExTechTextDisplay1.DisplayModeChanged
-        Dim i As Control
+        Dim lControl As Control
         Dim lIENUM As System.Collections.IEnumerator
-        Dim pSel As selector.BExSelectorDialog.SelUICtrlDDBox
+        Dim lSelector As selector.BExSelectorDialog.SelUICtrlDDBox
         lIENUM = pnlAreaMiddle.Controls.GetEnumerator
         While lIENUM.MoveNext()
-            i = CType(lIENUM.Current, System.Windows.Forms.Control)
-            If TypeOf (i) Is selector.BExSelectorDialog.SelUICtrlDDBox Then
-                pSel = CType(i, selector.BExSelectorDialog.SelUICtrlDDBox)
+            lControl = CType(lIENUM.Current, System.Windows.Forms.Control)
+            If TypeOf (lControl) Is selector.BExSelectorDialog.SelUICtrlDDBox Then
+                lSelector = CType(lControl, selector.BExSelectorDialog.SelUICtrlDDBox)
                 Select Case iMode
                     Case BExTechTextDisplay.DisplayMode.Key
-                        pSel.ChangeDisplayFormat(SELTPresentation.SELPresKey)
+                        lSelector.ChangeDisplayFormat(SELTPresentation.SELPresKey)
                     Case BExTechTextDisplay.DisplayMode.Text
-                        pSel.ChangeDisplayFormat(SELTPresentation.SELPresTxt)
+                        lSelector.ChangeDisplayFormat(SELTPresentation.SELPresTxt)
                     Case BExTechTextDisplay.DisplayMode.KeyText
-                        pSel.ChangeDisplayFormat(SELTPresentation.SELPresKeyTxt)
+                        lSelector.ChangeDisplayFormat(SELTPresentation.SELPresKeyTxt)
                     Case BExTechTextDisplay.DisplayMode.TextKey
-                        pSel.ChangeDisplayFormat(SELTPresentation.SELPresTxtKey)
+                        lSelector.ChangeDisplayFormat(SELTPresentation.SELPresTxtKey)
                 End Select
                 ' With several dropdowns, pDisplayMode ends as the format of the last one
                 ' visited. Dropdowns built later start with that format.
-                pDisplayMode = pSel.SelectorContext.DisplayFormat
+                pDisplayMode = lSelector.SelectorContext.DisplayFormat
             End If
         End While
     End Sub
