@@ -380,17 +380,12 @@ Public NotInheritable Class BExVarPersonalize
 
         Dim lSelectedValues As ISelFullSelectedValues = New SelSelectedValues("dummy")
         Dim lSelectedValue As ISelFullSelectedValue
-        Dim lLanguageDependent As String
         Dim lContext As SelContext
         Dim lValue As BExValue
         Dim lBExSelUIDialog As SelUIDialog
 
-        ' lLanguageDependent is never assigned before this point, so the context is always
-        ' requested with an empty string.
-        If lLanguageDependent Is Nothing Then lLanguageDependent = ""
-
         Try
-            lContext = CType(SELContextFactory.GetDefaultContext(SELTCaller.BExSelectorVariableScreen, iVariable.ObjectName, lLanguageDependent), SelContext)
+            lContext = SELContextFactory.GetDefaultContext(SELTCaller.BExSelectorVariableScreen, iVariable.ObjectName, "")
 
             If iVariable.VarType = BExVariable.VariableType.Characteristic Then
                 Select Case iVariable.ParameterSelection
@@ -570,11 +565,9 @@ Public NotInheritable Class BExVarPersonalize
 
     Private Sub MoveLeft()
         Dim lItem As ListViewItem
-        Dim lVariableSelections As VariableSelections
 
         ' Only the first selected item moves. The personalized list allows a single selection.
         If ltvPersonalizedVariables.SelectedItems.Count = 0 Then Exit Sub
-        lVariableSelections = CType(ltvPersonalizedVariables.SelectedItems(0).Tag, VariableSelections)
         ' A new item is built because a ListViewItem can belong to only one ListView. Text and Tag
         ' are copied across.
         lItem = New ListViewItem(New String() {ltvPersonalizedVariables.SelectedItems(0).SubItems(0).Text, ltvPersonalizedVariables.SelectedItems(0).SubItems(1).Text})
@@ -586,11 +579,9 @@ Public NotInheritable Class BExVarPersonalize
 
     Private Sub MoveRight()
         Dim lItem As ListViewItem
-        Dim lVariableSelections As VariableSelections
 
         ' The available list allows multi-select, but only the first selected item is moved.
         If ltvAvailableVariables.SelectedItems.Count = 0 Then Exit Sub
-        lVariableSelections = CType(ltvAvailableVariables.SelectedItems(0).Tag, VariableSelections)
         lItem = New ListViewItem(New String() {ltvAvailableVariables.SelectedItems(0).SubItems(0).Text, ltvAvailableVariables.SelectedItems(0).SubItems(1).Text})
         lItem.Tag = ltvAvailableVariables.SelectedItems(0).Tag
         ltvPersonalizedVariables.Items.AddRange(New ListViewItem() {lItem})
@@ -744,7 +735,6 @@ Public NotInheritable Class BExVarPersonalize
     ''' </summary>
     Private Sub ResizeControls()
 
-        Dim lCurrentFormWidth As Integer = Me.Width
         Dim lWidthDiff As Double
 
         lWidthDiff = pWidth / Me.Width

@@ -429,7 +429,6 @@ Partial Public NotInheritable Class BExVarScreen
         Dim lSelector As selector.BExSelectorDialog.SelUICtrlDDBox
         Dim lVariable As BExVariable
         Dim lContext As SelContext
-        Dim lCharacteristicSID As String
         Dim lBExHierarchy As BExVariables.ActiveHierarchy
         lBExHierarchy = New BExVariables.ActiveHierarchy
         Try
@@ -437,16 +436,13 @@ Partial Public NotInheritable Class BExVarScreen
             ' requested with the current entries.
             SetVariableContainer()
             lSelector = CType(iSender, selector.BExSelectorDialog.SelUICtrlDDBox)
-            lVariable = CType(CType(iSender, Control).Tag, BExVariable)
+            lVariable = CType(lSelector.Tag, BExVariable)
             ' GetF4Parameters fills lBExHierarchy. Its name, version, date and SID feed the
             ' context below.
             lVHParameters = pVariables.GetF4Parameters(lVariable.VarKey _
                                                             , lBExHierarchy _
                                                             , True)
             pActiveHierName = lBExHierarchy.Name
-            If lCharacteristicSID Is Nothing Then
-                lCharacteristicSID = ""
-            End If
             Dim lDTFInfo As New Globalization.DateTimeFormatInfo
             lDTFInfo.ShortDatePattern = "yyyyMMdd"
             Dim lHierDate As DateTime
@@ -732,7 +728,7 @@ Partial Public NotInheritable Class BExVarScreen
             pVariables.LoadVariants()
 
             If pVariables.Variants IsNot Nothing Then
-                lVariants = CType(pVariables.Variants, System.Collections.Hashtable)
+                lVariants = pVariables.Variants
                 cmbVariantList.Items.Clear()
                 cmbVariantList.Items.Add("")
                 lIENUM = lVariants.Keys.GetEnumerator()
@@ -959,7 +955,6 @@ Partial Public NotInheritable Class BExVarScreen
                     ' The baseline belongs to one selector. When a different selector fires,
                     ' the baseline starts empty again.
                     If pSenderTechNamePrev <> lTechName Then
-                        pSelectionPrev = Nothing
                         pSelectionPrev = New SelSelectedValues("dummy")
                     End If
 
@@ -1040,18 +1035,14 @@ Partial Public NotInheritable Class BExVarScreen
     ''' </summary>
     Private Sub SetSelectorContext(ByVal iVariable As com.sap.bi.et.analyzer.api.variables.BExVariable)
 
-        Dim lHierName As String
         Dim lSelections As ISelFullSelectedValues
         Dim lContext As SelContext
         Dim lVarValue As BExValue
 
         lSelections = pSelDropDown.Selections
 
-        If lHierName Is Nothing Then
-            lHierName = ""
-        End If
-        ' lHierName is always empty here, so the context starts without a hierarchy.
-        lContext = SELContextFactory.GetDefaultContext(SELTCaller.OlapVariables, iVariable.ObjectName, lHierName)
+        ' The context starts without a hierarchy.
+        lContext = SELContextFactory.GetDefaultContext(SELTCaller.OlapVariables, iVariable.ObjectName, "")
 
         If iVariable.VarType = com.sap.bi.et.analyzer.api.variables.BExVariable.VariableType.Characteristic Then
             ' Single allows at most one value. Range allows at most one range. Multiple allows
