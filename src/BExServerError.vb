@@ -119,7 +119,7 @@ Public Class BExServerError
     ''' <summary>
     ''' Process.Start opens the .html file with its associated program.
     ''' </summary>
-    Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstErrors.DoubleClick
+    Private Sub lstErrors_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstErrors.DoubleClick
         If lstErrors.SelectedItems.Count > 0 AndAlso Not lstErrors.SelectedItems.Item(0) Is Nothing Then
             Dim lFileName As String = GetLongText(CType(lstErrors.SelectedItems.Item(0).Tag, com.sap.bi.et.analyzer.api.BExMessage))
             If lFileName <> "" Then

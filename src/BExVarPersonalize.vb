@@ -509,19 +509,19 @@ Public NotInheritable Class BExVarPersonalize
         Dim lX As Integer = pX
         Dim llb As Integer = 0
         Dim lub As Integer = ltvPersonalizedVariables.Columns(0).Width
-        Dim x As Integer
+        Dim lColumn As Integer
         Dim lVariable As BExVariable
 
         lVariable = CType(pSelectedItem.Tag, VariableSelections).Variable
         If lVariable.VarType = BExVariable.VariableType.[Date] Or lVariable.VarType = BExVariable.VariableType.Interval Then
-            For x = 0 To ltvPersonalizedVariables.Columns.Count - 1
+            For lColumn = 0 To ltvPersonalizedVariables.Columns.Count - 1
                 If lX > llb AndAlso lX < lub Then
-                    pSubItemSelected = x
+                    pSubItemSelected = lColumn
                     pSubItemText = pSelectedItem.SubItems(pSubItemSelected).Text
                     Exit For
                 End If
                 llb = lub
-                If x + 1 < ltvPersonalizedVariables.Columns.Count Then lub = lub + ltvPersonalizedVariables.Columns(x + 1).Width
+                If lColumn + 1 < ltvPersonalizedVariables.Columns.Count Then lub = lub + ltvPersonalizedVariables.Columns(lColumn + 1).Width
             Next
             ' Column 0 holds the description and never opens the editor.
             If Not pSubItemSelected = 0 Then
@@ -636,7 +636,7 @@ Public NotInheritable Class BExVarPersonalize
         Dim lSelectedValue As ISelFullSelectedValue
         Dim lSelections As ISelFullSelectedValues
         Dim lValue As BExValue
-        Dim lSV As VariableSelections
+        Dim lVariableSelections As VariableSelections
         
         lSelections = New SelSelectedValues("dummy")
         For Each lValue In iVariable.VariableValues
@@ -654,11 +654,11 @@ Public NotInheritable Class BExVarPersonalize
             lSelections.Add(lSelectedValue)
         Next
 
-        ' lSV is a structure, so its fields can be set without New.
-        lSV.Variable = iVariable
-        lSV.Selections = lSelections
+        ' lVariableSelections is a structure, so its fields can be set without New.
+        lVariableSelections.Variable = iVariable
+        lVariableSelections.Selections = lSelections
 
-        Return lSV
+        Return lVariableSelections
 
     End Function
 
@@ -735,16 +735,16 @@ Public NotInheritable Class BExVarPersonalize
     ''' </summary>
     Private Sub ResizeControls()
 
-        Dim lWidthDiff As Double
+        Dim lWidthRatio As Double
 
-        lWidthDiff = pWidth / Me.Width
+        lWidthRatio = pWidth / Me.Width
 
 
         ' Resize can fire while InitializeComponent sets ClientSize, before Init records pWidth.
         ' The ratio is then 0, and this check keeps the panels from collapsing.
-        If lWidthDiff <> 0 Then
-            pnlLeft.Width = CInt(pnlLeft.Width * lWidthDiff)
-            pnlRight.Width = CInt(pnlRight.Width * lWidthDiff)
+        If lWidthRatio <> 0 Then
+            pnlLeft.Width = CInt(pnlLeft.Width * lWidthRatio)
+            pnlRight.Width = CInt(pnlRight.Width * lWidthRatio)
         End If
 
     End Sub
