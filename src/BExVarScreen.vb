@@ -255,8 +255,10 @@ Partial Public NotInheritable Class BExVarScreen
             ' redraw was suspended.
             Me.Visible = False
             Me.Visible = True
-            Me.Focus()
         End If
+        ' The form takes the focus after every build, also without the hide-and-show, so the
+        ' control that had it (the variant list after a save dialog) takes keys again.
+        Me.Focus()
         Me.Refresh()
         Me.Cursor = Cursors.Default
     End Sub

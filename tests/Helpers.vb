@@ -121,6 +121,16 @@ Friend Module Helpers
     End Sub
 
     ''' <summary>
+    ''' Presses a character key as the keyboard does: on the control that has the focus.
+    ''' </summary>
+    Friend Sub Press(ByVal iParent As Control, ByVal iKey As Char)
+        For Each lControl As Control In iParent.Controls
+            If lControl.Focused Then Raise(lControl, "OnKeyPress", New KeyPressEventArgs(iKey))
+            Press(lControl, iKey)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Opens a dropdown's list and returns it.
     ''' </summary>
     Friend Function OpenList(ByVal iDropDown As Control) As ComboBox

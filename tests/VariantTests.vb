@@ -65,22 +65,41 @@ Public Class VariantTests
         Assert.Equal("Spain", lShown)
     End Sub
 
+    ''' <summary>
+    ''' Save as saves a new variant and selects it; after overwriting a variant, the variant list
+    ''' takes a typed letter.
+    ''' </summary>
     <Fact>
     Public Sub SaveAsSavesANewVariantAndSelectsIt()
+        Dim lShown As New List(Of String)
         Dim lVariables As BExVariables = Screen(Sub(iScreen)
                                                     Answer(Of BExSaveVariant)(Sub(iDialog) iDialog.cmdCancel.PerformClick())
                                                     iScreen.cmdSaveAs.PerformClick()
                                                     Type(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG"), "3000")
                                                     Answer(Of BExSaveVariant)(Sub(iDialog)
-                                                                                  iDialog.txtVariantName.Text = "Q2 plan"
+                                                                                  iDialog.txtVariantName.Text = "Spain only"
                                                                                   iDialog.cmdOk.PerformClick()
                                                                               End Sub)
                                                     iScreen.cmdSaveAs.PerformClick()
-                                                    Assert.Equal("Q2 plan", iScreen.cmbVariantList.Text)
-                                                    Assert.Equal(New String() {"", "Q2 plan", "Quarter 1"}, Entries(iScreen.cmbVariantList).OrderBy(Function(iText) iText).ToArray())
+                                                    Assert.Equal("Spain only", iScreen.cmbVariantList.Text)
+                                                    Assert.Equal(New String() {"", "Quarter 1", "Spain only"}, Entries(iScreen.cmbVariantList).OrderBy(Function(iText) iText).ToArray())
+
+                                                    Pick(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZPLANT"), "Lyon")
+                                                    Answer(Of BExSaveVariant)(Sub(iDialog)
+                                                                                  iDialog.rdbOverwrite.Checked = True
+                                                                                  Choose(iDialog.cbxVariants, "Quarter 1")
+                                                                                  iDialog.cmdOk.PerformClick()
+                                                                              End Sub)
+                                                    iScreen.cmdSaveAs.PerformClick()
+                                                    iScreen.cmbVariantList.Select()
+                                                    For Each lKey As Char In "sq"
+                                                        Press(iScreen, lKey)
+                                                        lShown.Add(iScreen.cmbVariantList.Text & ": " & Shown(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZSALESORG")) & ", " & Shown(Row(Of SelUICtrlDDBox)(iScreen.pnlAreaMiddle, "ZPLANT")))
+                                                    Next
                                                 End Sub)
-        Assert.Equal(New String() {"Q2 plan", "Quarter 1"}, StoredVariants(lVariables))
-        lVariables.SetVariantValues(lVariables.Variants.Keys.Cast(Of String).First(Function(iKey) CStr(lVariables.Variants(iKey)) = "Q2 plan"))
+        Assert.Equal(New String() {"Spain only: Spain, Hamburg", "Quarter 1: Spain, Lyon"}, lShown)
+        Assert.Equal(New String() {"Quarter 1", "Spain only"}, StoredVariants(lVariables))
+        lVariables.SetVariantValues(lVariables.Variants.Keys.Cast(Of String).First(Function(iKey) CStr(lVariables.Variants(iKey)) = "Spain only"))
         Assert.Equal("I EQ 3000", Values(lVariables, "ZSALESORG"))
     End Sub
 
